@@ -14,7 +14,7 @@ Partial Public Class RightWriterForm
     Private ReadOnly SummaryTemplate As String
     Private ResultsGenerated As Boolean
 
-    Private Sub RightWriteBrowser_Navigating(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserNavigatingEventArgs)
+    Private Sub RightWriteBrowser_Navigating(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserNavigatingEventArgs) Handles RightWriteBrowser.Navigating
         ' Cleared on every navigation, including ones cancelled below.
         ResultsGenerated = False
 

@@ -11,7 +11,7 @@ Partial Public Class RightWriterForm
     ''' finishes loading. When a saved file is being opened, it shows that file's stored results
     ''' instead.
     ''' </summary>
-    Private Sub ResultsBrowser_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs)
+    Private Sub ResultsBrowser_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles ResultsBrowser.DocumentCompleted
         Dim Output As String = String.Empty
         Dim VeryHardGradeText As String
         Dim HardGradeText As String

@@ -51,12 +51,22 @@ Partial Public Class RightWriterForm
     Friend WithEvents AnalysisStyle As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents WordDictionary As NetSpell.SpellChecker.Dictionary.WordDictionary
 
+    Public Sub New()
+        InitializeComponent()
+        DataPath = Path.Combine(Application.StartupPath, "Data")
+        xmlDataFile = Path.Combine(Application.StartupPath, "RightWriterCodes.xml")
+        ' One analyzer marker, such as "<<* 12. REPLACE utilize BY use *>>" or "<<** SUMMARY **>>".
+        AllCodesPattern = "<<\*.*?\*>>"
+        SummaryTemplate = Path.Combine(Application.StartupPath, "summary.htm")
+        OutPutFileWatcher.Path = DataPath
+    End Sub
+
     ''' <summary>
     ''' Builds the report after test.htm finishes loading. With openFile set it restores a saved
     ''' analysis; otherwise it parses the analyzer output in test.out and turns each marked code
     ''' into a highlighted span plus a hidden tooltip div.
     ''' </summary>
-    Private Sub RightWriteBrowser_DocumentCompleted(ByVal sender As Object, ByVal e As WebBrowserDocumentCompletedEventArgs)
+    Private Sub RightWriteBrowser_DocumentCompleted(ByVal sender As Object, ByVal e As WebBrowserDocumentCompletedEventArgs) Handles RightWriteBrowser.DocumentCompleted
         Try
             Dim scriptElement As HtmlElement
             Dim codeMatches As MatchCollection
@@ -246,7 +256,7 @@ Partial Public Class RightWriterForm
                                 If position >= 0 Then
                                     ' A match found by either of the first two tries is stored
                                     ' with a single leading space. The check on the marker's line
-                                    ' trims it again if that form is not present.
+                                    ' trims it again if that form is not at the position found.
                                     codedText = " " & codedText.Trim()
                                 ElseIf position < 0 Then
                                     position = paraElement.InnerHtml.IndexOf(codedText.Trim())
@@ -288,7 +298,7 @@ Partial Public Class RightWriterForm
                                     Dim hiddenSpan As HtmlElement = MakeHiddenSpan(codeMatch.Value, codeMatch.Index)
                                     hiddenDiv.InnerHtml = hiddenSpan.OuterHtml
                                     RightWriteBrowser.Document.Body.AppendChild(hiddenDiv)
-                                    If Not paraElement.InnerHtml.Contains(codedText) Then codedText = codedText.Trim()
+                                    If paraElement.InnerHtml.IndexOf(codedText) <> position Then codedText = codedText.Trim()
                                     ' The removed length equals the matched text's length. For
                                     ' example, " word" at position 10 removes characters 10 to 14
                                     ' and puts the span in their place.
@@ -376,7 +386,7 @@ Partial Public Class RightWriterForm
         End If
     End Sub
 
-    Private Sub RightWriterForm_Load(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub RightWriterForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         CleanFiles()
         TextToAnalyzeRTB.ScrollBars = RichTextBoxScrollBars.ForcedBoth
         Me.Refresh()
@@ -493,7 +503,7 @@ Partial Public Class RightWriterForm
         End If
     End Function
 
-    Private Sub StopButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub StopButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles StopButton.Click
         ' Only sets the flag. The report loop and the Exited handler stop at their next check of
         ' it.
         CanceledProcessing = True
@@ -512,7 +522,7 @@ Partial Public Class RightWriterForm
         writer.Close()
     End Sub
 
-    Private Sub OpenToolStripButton_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub OpenToolStripButton_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles OpenToolStripButton.MouseUp
         ' Moves the point down by the toolstrip height so the menu opens below the button, then
         ' converts it to screen coordinates.
         Dim menuPoint As New Point(e.X, e.Y + RightWriterMainToolStrip.Height)
@@ -535,7 +545,7 @@ Partial Public Class RightWriterForm
         Application.ExitThread()
     End Sub
 
-    Private Sub ExicuteShell_Exited(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ExicuteShell_Exited(ByVal sender As Object, ByVal e As EventArgs) Handles ExecuteShell.Exited
         If openFile Then
             GenerateHtml()
         Else
@@ -564,7 +574,7 @@ Partial Public Class RightWriterForm
         End If
     End Sub
 
-    Private Sub SelectAllToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SelectAllToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SelectAllToolStripMenuItem.Click, SelectAllContextItem.Click
         TextToAnalyzeRTB.SelectAll()
         ReportTabControl.SelectedTab = InputPage
     End Sub
@@ -583,7 +593,7 @@ Partial Public Class RightWriterForm
                 fileText = reader.Text
                 reader.Dispose()
                 result = fileText
-            Catch ex As FileNotFoundException
+            Catch ex As IOException
                 ' On a missing file the error message is returned as the text and then parsed as
                 ' analyzer output. The demo build returns empty text, which yields no codes.
                 result = ex.Message & " ReadTestFile"
@@ -592,14 +602,14 @@ Partial Public Class RightWriterForm
         Return result
     End Function
 
-    Private Sub OutPutFileWatcher_Changed(ByVal sender As Object, ByVal e As FileSystemEventArgs)
+    Private Sub OutPutFileWatcher_Changed(ByVal sender As Object, ByVal e As FileSystemEventArgs) Handles OutPutFileWatcher.Changed
         Dim outputInfo As New FileInfo(DataPath & "\test.out")
         ' Shows the growing size of test.out while the analyzer writes it.
         UpdateStatus("Analyzing test.txt(" & CStr(outputInfo.Length) & ")...(please wait)")
         outputInfo = Nothing
     End Sub
 
-    Private Sub SetOptions_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SetOptions_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripMenuItem2.Click
         Dim pages As New PropertyPages()
         If pages.ShowDialog() = DialogResult.OK Then
             ' Settings are saved and reapplied only when the dialog is confirmed with OK.
@@ -610,7 +620,7 @@ Partial Public Class RightWriterForm
         End If
     End Sub
 
-    Private Sub MaximizeMeButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub MaximizeMeButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MaximizeMeButton.Click
         If WindowState = FormWindowState.Maximized Then
             WindowState = FormWindowState.Normal
             MaximizeMeButton.ToolTipText = "Maximize"
@@ -637,8 +647,9 @@ Partial Public Class RightWriterForm
         End If
     End Sub
 
-    Private Sub ShowHtmlToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim htmlText As String = RightWriteBrowser.Document.Title & vbCrLf & RightWriteBrowser.Document.Body.InnerHtml
+    Private Sub ShowHtmlToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ShowHtmlToolStripMenuItem.Click, ShowSummaryCode.Click
+        Dim shownBrowser As WebBrowser = If(sender Is ShowSummaryCode, ResultsBrowser, RightWriteBrowser)
+        Dim htmlText As String = shownBrowser.Document.Title & vbCrLf & shownBrowser.Document.Body.InnerHtml
         ' Relative path, so the file lands in the current directory and opens with the shell's
         ' default program for .txt.
         Dim writer As New StreamWriter("htmltext.txt")
@@ -646,5 +657,311 @@ Partial Public Class RightWriterForm
         writer.Flush()
         writer.Close()
         Process.Start("htmltext.txt")
+    End Sub
+
+    Private Sub Analyze_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AnalyzeButton.Click, AnalyzeToolStripButton.Click, AnalyzeToolStripMenuItem.Click
+        CanceledProcessing = False
+        entered_execute_exited = False
+        EnableControls(False)
+        SetWaitCursor(True)
+        WriteTextFile(TextToAnalyzeRTB.Text)
+        ' The engine is named by its path: a relative name is not looked up in WorkingDirectory.
+        ExecuteShell.StartInfo.WorkingDirectory = DataPath
+        ExecuteShell.StartInfo.FileName = Path.Combine(DataPath, "right.exe")
+        ExecuteShell.EnableRaisingEvents = True
+        OutPutFileWatcher.EnableRaisingEvents = True
+        UpdateStatus("Analyzing test.txt...(please wait)")
+        ExecuteShell.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Creates an element of the given tag (a SPAN when none is given), appends it to the
+    ''' report's body and returns it.
+    ''' </summary>
+    Private Function AppendText(ByVal text As String, ByVal tag As String, ByVal id As String, ByVal style As String) As HtmlElement
+        Dim element As HtmlElement = RightWriteBrowser.Document.CreateElement(If(tag = String.Empty, "SPAN", tag))
+        element.InnerText = text
+        If id <> String.Empty Then element.Id = id
+        If style <> String.Empty Then element.Style = style
+        Return RightWriteBrowser.Document.Body.AppendChild(element)
+    End Function
+
+    ''' <summary>
+    ''' The CSS for report paragraphs, the disclaimer and each kind of code, from the colour
+    ''' settings.
+    ''' </summary>
+    Private Function GetCodeStyle(ByVal kind As String) As String
+        Select Case kind
+            Case "paragraph"
+                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.Paragraph_Background) & ";"
+            Case "disclaimer"
+                Return "font-size:smaller; font-style:italic;"
+            Case "Usage"
+                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.UsageColor) & ";"
+            Case "Style"
+                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.StyleColor) & ";"
+            Case "Punctuation"
+                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.PunctuationColor) & ";"
+            Case "Grammar"
+                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.GrammarColor) & ";"
+            Case "Capitalization"
+                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.CapitalizationColor) & ";"
+            Case Else
+                Return String.Empty
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The Codes row of the first rule number in the text, or Nothing when the table has none.
+    ''' </summary>
+    Private Function FindCode(ByVal code As String) As DataRowView
+        Dim position As Integer = xmlbs.Find("Number", Regex.Match(code, "\d+").Value)
+        If position < 0 Then Return Nothing
+        Return CType(xmlbs(position), DataRowView)
+    End Function
+
+    Private Function GetCode(ByVal code As String) As String
+        Dim row As DataRowView = FindCode(code)
+        If row Is Nothing Then Return String.Empty
+        Return CStr(row("Kind"))
+    End Function
+
+    ''' <summary>
+    ''' The marker's message with its rule number, for example "12. REPLACE utilize BY use".
+    ''' </summary>
+    Private Function CleanUpCodedLine(ByVal code As String) As String
+        Return code.Trim("<"c, ">"c, "*"c, " "c)
+    End Function
+
+    ''' <summary>
+    ''' The tooltip's text: the message, its kind and the explanation of its rule.
+    ''' </summary>
+    Private Function ClarifyCode(ByVal message As String, ByVal kind As String) As String
+        Dim row As DataRowView = FindCode(message)
+        If row Is Nothing Then Return message
+        Return message & " (" & kind & "): " & CStr(row("Explanation"))
+    End Function
+
+    ''' <summary>
+    ''' A SPAN, not yet in the document, that holds the code's tooltip text under an id made
+    ''' from the code's index in the output.
+    ''' </summary>
+    Private Function MakeHiddenSpan(ByVal code As String, ByVal index As Integer) As HtmlElement
+        Dim hiddenSpan As HtmlElement = RightWriteBrowser.Document.CreateElement("SPAN")
+        hiddenSpan.Id = "code" & CStr(index)
+        hiddenSpan.InnerText = ClarifyCode(CleanUpCodedLine(code), GetCode(code))
+        Return hiddenSpan
+    End Function
+
+    ''' <summary>
+    ''' The coloured span around the text; hovering it shows the hidden span as a tooltip.
+    ''' </summary>
+    Private Function MakeSpan(ByVal code As String, ByVal text As String, ByVal hiddenId As String) As String
+        Return "<span style=""" & GetCodeStyle(GetCode(code)) & """ onmouseover=""TagToTip('" & hiddenId & "')"" onmouseout=""UnTip()"">" & text & "</span>"
+    End Function
+
+    ''' <summary>
+    ''' The text after a marker up to the next marker, or to the end.
+    ''' </summary>
+    Private Function GetParaGraph(ByVal text As String, ByVal codeMatch As Match) As String
+        Dim nextMatch As Match = codeMatch.NextMatch()
+        If nextMatch.Success Then Return GetParaGraph(text, codeMatch, nextMatch)
+        Return text.Substring(codeMatch.Index + codeMatch.Length)
+    End Function
+
+    ''' <summary>
+    ''' The text between the end of the first match and the start of the second.
+    ''' </summary>
+    Private Function GetParaGraph(ByVal text As String, ByVal startMatch As Match, ByVal endMatch As Match) As String
+        Return text.Substring(startMatch.Index + startMatch.Length, endMatch.Index - startMatch.Index - startMatch.Length)
+    End Function
+
+    ''' <summary>
+    ''' The trimmed text after the first colon of the first line matching the pattern.
+    ''' </summary>
+    Private Function ExtractValue(ByVal text As String, ByVal pattern As String) As String
+        Dim found As MatchCollection = DoSearch(text, pattern)
+        If found.Count = 0 Then Return String.Empty
+        Return found(0).Value.Substring(found(0).Value.IndexOf(":"c) + 1).Trim()
+    End Function
+
+    ''' <summary>
+    ''' The ordinal of a grade: 1st, 2nd, 3rd, 4th, 11th, 21st...
+    ''' </summary>
+    Private Function MakeGradeText(ByVal grade As Integer) As String
+        If grade Mod 100 >= 11 And grade Mod 100 <= 13 Then Return CStr(grade) & "th"
+        Select Case grade Mod 10
+            Case 1
+                Return CStr(grade) & "st"
+            Case 2
+                Return CStr(grade) & "nd"
+            Case 3
+                Return CStr(grade) & "rd"
+            Case Else
+                Return CStr(grade) & "th"
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The HTML colour of a summary chart: FK, FOG, ST, DS or JAR.
+    ''' </summary>
+    Private Function GetColor(ByVal chart As String) As String
+        Select Case chart
+            Case "FK"
+                Return ColorTranslator.ToHtml(My.Settings.Flesh_Kincaid_BackColor)
+            Case "FOG"
+                Return ColorTranslator.ToHtml(My.Settings.Fog_BackColor)
+            Case "ST"
+                Return ColorTranslator.ToHtml(My.Settings.Relative_Strength_BackColor)
+            Case "DS"
+                Return ColorTranslator.ToHtml(My.Settings.Descriptive_Index_BackColor)
+            Case Else
+                Return ColorTranslator.ToHtml(My.Settings.Jargon_Index_BackBolor)
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' Removes the last run's input and output.
+    ''' </summary>
+    Private Sub CleanFiles()
+        If File.Exists(DataPath & "\test.txt") Then File.Delete(DataPath & "\test.txt")
+        If File.Exists(DataPath & "\test.out") Then File.Delete(DataPath & "\test.out")
+    End Sub
+
+    ''' <summary>
+    ''' Waits for the given time while the window keeps handling its events.
+    ''' </summary>
+    Private Sub Wait(ByVal milliseconds As Integer)
+        Dim waitUntil As DateTime = DateTime.Now.AddMilliseconds(milliseconds)
+        Do While DateTime.Now < waitUntil
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
+    Private Sub Paste_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PasteButton.Click, PasteToolStripButton.Click, PasteToolStripMenuItem.Click, PasteContextMenuItem.Click
+        ReportTabControl.SelectedTab = InputPage
+        TextToAnalyzeRTB.SelectedText = Clipboard.GetText()
+        userpasted = True
+    End Sub
+
+    Private Sub Copy_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CopyToolStripMenuItem.Click, CopyContextMenuItem.Click
+        TextToAnalyzeRTB.Copy()
+    End Sub
+
+    Private Sub Clear_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ClearButton.Click, ClearToolStripButton.Click, ClearToolStripMenuItem.Click
+        ClearScreen()
+    End Sub
+
+    ''' <summary>
+    ''' Empties the input and both report pages and forgets the open analysis report.
+    ''' </summary>
+    Private Sub ClearScreen()
+        TextToAnalyzeRTB.Clear()
+        RightWriteBrowser.Document.Body.InnerHtml = String.Empty
+        ResultsBrowser.Document.Body.InnerHtml = String.Empty
+        CurAnalysisFile = Nothing
+        openFile = False
+        StatusCurrentAnalysisReport.Text = String.Empty
+        UpdateStatus("Ready")
+        ReportTabControl.SelectedTab = InputPage
+    End Sub
+
+    Private Sub OpenTextFile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenTextFileToolStripMenuItem.Click, OpenTextFile.Click
+        Dim openDialog As New OpenFileDialog()
+        openDialog.Filter = "Text files (*.txt)|*.txt|All files (*.*)|*.*"
+        If openDialog.ShowDialog() = DialogResult.OK Then
+            TextToAnalyzeRTB.LoadFile(openDialog.FileName, RichTextBoxStreamType.PlainText)
+            ReportTabControl.SelectedTab = InputPage
+        End If
+    End Sub
+
+    Private Sub ShowOpenFileContextMenu(ByVal screenPoint As Point)
+        OpenFileContextMenu.Show(screenPoint)
+    End Sub
+
+    Private Function isTextFile(ByVal fileName As String) As Boolean
+        Return fileName.ToLower().EndsWith(".txt")
+    End Function
+
+    Private Function isRwaFile(ByVal fileName As String) As Boolean
+        Return fileName.ToLower().EndsWith(".rwa")
+    End Function
+
+    Private Sub SaveToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SaveToolStripMenuItem.Click
+        Dim saveDialog As New SaveFileDialog()
+        saveDialog.Filter = "Analysis reports (*.rwa)|*.rwa"
+        If saveDialog.ShowDialog() = DialogResult.OK Then
+            Dim report As New AnalysisFile()
+            report.Analysis = RightWriteBrowser.Document.Body.InnerHtml
+            report.Results = ResultsBrowser.Document.Body.InnerHtml
+            report.Save(saveDialog.FileName)
+            StatusCurrentAnalysisReport.Text = Path.GetFileName(saveDialog.FileName)
+        End If
+    End Sub
+
+    Private Sub OpenAnalysisFile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OpenAnalysisFileMenuItem.Click, OpenAnalysisReport.Click
+        Dim openDialog As New OpenFileDialog()
+        openDialog.Filter = "Analysis reports (*.rwa)|*.rwa"
+        If openDialog.ShowDialog() = DialogResult.OK Then OpenSavedAnalysisFile(openDialog.FileName, sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' Reads a saved report and reloads the report page, whose DocumentCompleted then restores
+    ''' both pages from it.
+    ''' </summary>
+    Private Sub OpenSavedAnalysisFile(ByVal fileName As String, ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            CurAnalysisFile = AnalysisFile.Load(fileName)
+            openFile = True
+            StatusCurrentAnalysisReport.Text = Path.GetFileName(fileName)
+            GenerateHtml()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub Print_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PrintToolStripMenuItem.Click, PrintSummaryReportToolStripMenuItem.Click
+        Try
+            If sender Is PrintToolStripMenuItem Then
+                RightWriteBrowser.ShowPrintDialog()
+            Else
+                ResultsBrowser.ShowPrintDialog()
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExitToolStripMenuItem.Click
+        Me.Close()
+    End Sub
+
+    Private Sub RightWriterForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        isformClosing = True
+    End Sub
+
+    Private Sub SpellCheckButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SpellCheckButton.Click
+        Dim checkForm As New SpellCheckForm()
+        checkForm.spellControl.Dictionary = WordDictionary
+        checkForm.spellControl.Text = TextToAnalyzeRTB.Text
+        If checkForm.ShowDialog(Me) = DialogResult.OK Then TextToAnalyzeRTB.Text = checkForm.spellControl.Text
+    End Sub
+
+    Private Sub SetReportFontToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SetReportFontToolStripMenuItem.Click
+        Dim fontPicker As New FontDialog()
+        fontPicker.Font = My.Settings.BodyFont
+        If fontPicker.ShowDialog() = DialogResult.OK Then
+            My.Settings.BodyFont = fontPicker.Font
+            My.Settings.Save()
+        End If
+    End Sub
+
+    Private Sub ReadMe_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ReadMeToolStripMenuItem.Click, HelpToolStripButton.Click
+        Process.Start(Path.Combine(Application.StartupPath, "ReadMe.txt"))
+    End Sub
+
+    Private Sub AboutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AboutToolStripMenuItem.Click
+        MessageBox.Show(Application.ProductName & " " & My.Application.Info.Version.ToString(), "About")
     End Sub
 End Class
