@@ -51,3 +51,52 @@ Module Harness
         Return form.RightWriteBrowser.Document.Body.InnerHtml
     End Function
 End Module
+
+''' <summary>
+''' Answers the program's dialogs (file dialogs, message boxes, the options and font dialogs) as
+''' a person would, while the program waits in them.
+''' </summary>
+Module Dialogs
+    ''' <summary>
+    ''' Runs the action that opens a dialog and answers each dialog that then opens, one answer
+    ''' a dialog, in order.
+    ''' </summary>
+    Sub AnswerDialogs(ByVal open As Action, ByVal ParamArray answers() As Action(Of Form))
+        Dim pending As New Queue(Of Action(Of Form))(answers)
+        Dim answered As Form = Nothing
+        Dim failure As Exception = Nothing
+        Using timer As New Timer With {.Interval = 300}
+            AddHandler timer.Tick,
+                Sub()
+                    Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                    If dialog Is Nothing OrElse dialog Is answered OrElse pending.Count = 0 Then Return
+                    answered = dialog
+                    Try
+                        pending.Dequeue()(dialog)
+                    Catch ex As Exception
+                        failure = ex
+                        dialog.Close()
+                    End Try
+                End Sub
+            timer.Start()
+            open()
+        End Using
+        If failure IsNot Nothing Then Throw failure
+        Assert.True(pending.Count = 0, "a dialog did not open")
+    End Sub
+
+    ''' <summary>
+    ''' Every control on the dialog, nested ones included.
+    ''' </summary>
+    Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(child) AllControls(child).Concat({child}))
+    End Function
+
+    ''' <summary>
+    ''' Types the file's name into a file dialog and clicks its Open or Save button.
+    ''' </summary>
+    Sub ChooseFile(ByVal dialog As Form, ByVal fileName As String)
+        AllControls(dialog).OfType(Of ComboBox)().First(Function(box) box.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+        AllControls(dialog).OfType(Of Button)().First(Function(button) button.Text = "Open" OrElse button.Text = "Save").PerformClick()
+    End Sub
+End Module

@@ -1,0 +1,68 @@
+Public Class FileTests
+    Private ReadOnly folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "rightwriter-tests")
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(folder)
+    End Sub
+
+    <Fact>
+    Public Sub OpenTextFileFillsTheInput()
+        Dim textFile As String = IO.Path.Combine(folder, "letter.txt")
+        IO.File.WriteAllText(textFile, "Dear reader, this text comes from a file.")
+        Dim form As RightWriterForm = StartProgram()
+        Try
+            AnswerDialogs(Sub() form.OpenTextFileToolStripMenuItem.PerformClick(), Sub(dialog) ChooseFile(dialog, textFile))
+            Assert.Equal("Dear reader, this text comes from a file.", form.TextToAnalyzeRTB.Text)
+            Assert.Same(form.InputPage, form.ReportTabControl.SelectedTab)
+        Finally
+            form.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ASavedReportOpensBackIntoBothTabsAfterClear()
+        Dim reportFile As String = IO.Path.Combine(folder, "saved.rwa")
+        IO.File.Delete(reportFile)
+        Dim form As RightWriterForm = StartProgram()
+        Try
+            Analyze(form, "We utilize the new tools in order to save time.")
+            form.RightWriteBrowser.Navigate(New Uri(form.RightWriteBrowser.Url, "#ShowSummary"))
+            WaitFor(Function() form.ReportTabControl.SelectedTab Is form.SummaryPage)
+            AnswerDialogs(Sub() form.SaveToolStripMenuItem.PerformClick(), Sub(dialog) ChooseFile(dialog, reportFile))
+            Assert.Equal("saved.rwa", form.StatusCurrentAnalysisReport.Text)
+
+            form.ClearButton.PerformClick()
+            Assert.Equal(String.Empty, form.TextToAnalyzeRTB.Text)
+            Assert.Equal(String.Empty, form.RightWriteBrowser.Document.Body.InnerHtml)
+            Assert.Equal(String.Empty, form.ResultsBrowser.Document.Body.InnerHtml)
+            Assert.Equal(String.Empty, form.StatusCurrentAnalysisReport.Text)
+            Assert.Same(form.InputPage, form.ReportTabControl.SelectedTab)
+
+            AnswerDialogs(Sub() form.OpenAnalysisFileMenuItem.PerformClick(), Sub(dialog) ChooseFile(dialog, reportFile))
+            WaitFor(Function() form.ResultsBrowser.Document IsNot Nothing AndAlso form.ResultsBrowser.Document.Body.InnerHtml.Contains("<li>Total number of words : 10</li>"))
+            Assert.Contains(">utilize</span>", form.RightWriteBrowser.Document.Body.InnerHtml)
+            Assert.Equal("saved.rwa", form.StatusCurrentAnalysisReport.Text)
+        Finally
+            form.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OpeningAFileThatIsNotAReportSaysSoAndChangesNothing()
+        Dim notReport As String = IO.Path.Combine(folder, "notes.rwa")
+        IO.File.WriteAllText(notReport, "just some notes")
+        Dim form As RightWriterForm = StartProgram()
+        Try
+            Dim message As Form = Nothing
+            AnswerDialogs(Sub() form.OpenAnalysisFileMenuItem.PerformClick(), Sub(dialog) ChooseFile(dialog, notReport),
+                          Sub(box)
+                              message = box
+                              box.Close()
+                          End Sub)
+            Assert.NotNull(message)
+            Assert.Equal(String.Empty, form.StatusCurrentAnalysisReport.Text)
+        Finally
+            form.Dispose()
+        End Try
+    End Sub
+End Class
