@@ -958,7 +958,11 @@ Partial Public Class RightWriterForm
     End Sub
 
     Private Sub ReadMe_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ReadMeToolStripMenuItem.Click, HelpToolStripButton.Click
-        Process.Start(Path.Combine(Application.StartupPath, "ReadMe.txt"))
+        Try
+            Process.Start(Path.Combine(Application.StartupPath, "ReadMe.txt"))
+        Catch ex As Exception
+            UpdateStatus(ex.Message)
+        End Try
     End Sub
 
     Private Sub AboutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AboutToolStripMenuItem.Click

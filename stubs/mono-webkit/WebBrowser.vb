@@ -67,6 +67,8 @@ Friend Class Engine
                 host = Control.FromHandle(args(0))
                 view = New RichTextBox With {.ReadOnly = True, .DetectUrls = False, .BackColor = Color.White, .Dock = DockStyle.Fill}
                 AddHandler view.MouseClick, AddressOf ViewClicked
+                ' The control's own context menu (the program's Show Html...) shows over the view.
+                view.ContextMenuStrip = host.ContextMenuStrip
                 host.Controls.Add(view)
                 refresher = New Timer With {.Interval = 250, .Enabled = True}
                 Return True
