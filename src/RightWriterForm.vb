@@ -691,24 +691,26 @@ Partial Public Class RightWriterForm
     ''' settings.
     ''' </summary>
     Private Function GetCodeStyle(ByVal kind As String) As String
+        Dim shade As Color
         Select Case kind
-            Case "paragraph"
-                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.Paragraph_Background) & ";"
             Case "disclaimer"
                 Return "font-size:smaller; font-style:italic;"
+            Case "paragraph"
+                shade = My.Settings.Paragraph_Background
             Case "Usage"
-                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.UsageColor) & ";"
+                shade = My.Settings.UsageColor
             Case "Style"
-                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.StyleColor) & ";"
+                shade = My.Settings.StyleColor
             Case "Punctuation"
-                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.PunctuationColor) & ";"
+                shade = My.Settings.PunctuationColor
             Case "Grammar"
-                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.GrammarColor) & ";"
+                shade = My.Settings.GrammarColor
             Case "Capitalization"
-                Return "background-color:" & ColorTranslator.ToHtml(My.Settings.CapitalizationColor) & ";"
+                shade = My.Settings.CapitalizationColor
             Case Else
                 Return String.Empty
         End Select
+        Return "background-color:" & ColorTranslator.ToHtml(shade) & ";"
     End Function
 
     ''' <summary>

@@ -58,19 +58,17 @@ End Module
 ''' </summary>
 Module Dialogs
     ''' <summary>
-    ''' Runs the action that opens a dialog and answers each dialog that then opens, one answer
-    ''' a dialog, in order.
+    ''' Runs the action that opens a dialog and, while a dialog is open, takes the next answer
+    ''' on it each time the timer ticks.
     ''' </summary>
     Sub AnswerDialogs(ByVal open As Action, ByVal ParamArray answers() As Action(Of Form))
         Dim pending As New Queue(Of Action(Of Form))(answers)
-        Dim answered As Form = Nothing
         Dim failure As Exception = Nothing
         Using timer As New Timer With {.Interval = 300}
             AddHandler timer.Tick,
                 Sub()
                     Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
-                    If dialog Is Nothing OrElse dialog Is answered OrElse pending.Count = 0 Then Return
-                    answered = dialog
+                    If dialog Is Nothing OrElse pending.Count = 0 Then Return
                     Try
                         pending.Dequeue()(dialog)
                     Catch ex As Exception
@@ -82,7 +80,7 @@ Module Dialogs
             open()
         End Using
         If failure IsNot Nothing Then Throw failure
-        Assert.True(pending.Count = 0, "a dialog did not open")
+        Assert.True(pending.Count = 0, "a dialog closed before its answers")
     End Sub
 
     ''' <summary>

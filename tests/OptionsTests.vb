@@ -3,11 +3,10 @@ Public Class OptionsTests
     Public Sub OptionsWithTechnicalCopiesItsRulesAndShowsTheStyle()
         Dim form As RightWriterForm = StartProgram()
         Try
-            AnswerDialogs(Sub() form.ToolStripMenuItem2.PerformClick(),
-                          Sub(dialog)
-                              CType(dialog, PropertyPages).Technical.Checked = True
-                              CType(dialog, PropertyPages).OK_Button.PerformClick()
-                          End Sub)
+            ChooseOptions(form, Sub(pages)
+                                    pages.Technical.Checked = True
+                                    pages.OK_Button.PerformClick()
+                                End Sub)
             Assert.Equal(IO.File.ReadAllText("Technical.RWCONFIG.DCT"), IO.File.ReadAllText(IO.Path.Combine("Data", "RWCONFIG.DCT")))
             Assert.Equal("Technical", form.AnalysisStyle.Text)
         Finally
@@ -21,11 +20,7 @@ Public Class OptionsTests
     Public Sub AColourChosenForAKindShowsInTheNextReport()
         Dim form As RightWriterForm = StartProgram()
         Try
-            AnswerDialogs(Sub() form.ToolStripMenuItem2.PerformClick(),
-                          Sub(dialog)
-                              ShowColours(CType(dialog, PropertyPages)).SetUsageColor.BackColor = Color.Orange
-                              CType(dialog, PropertyPages).OK_Button.PerformClick()
-                          End Sub)
+            ChooseOptions(form, Sub(pages) pages.OK_Button.PerformClick(), Color.Orange)
             Assert.Matches("<span style=""background-color:Orange;""[^>]*>utilize</span>", Analyze(form, "We utilize the new tools."))
         Finally
             form.Dispose()
@@ -37,11 +32,7 @@ Public Class OptionsTests
     Public Sub CancelUndoesTheChosenColour()
         Dim form As RightWriterForm = StartProgram()
         Try
-            AnswerDialogs(Sub() form.ToolStripMenuItem2.PerformClick(),
-                          Sub(dialog)
-                              ShowColours(CType(dialog, PropertyPages)).SetUsageColor.BackColor = Color.Orange
-                              CType(dialog, PropertyPages).Cancel_Button.PerformClick()
-                          End Sub)
+            ChooseOptions(form, Sub(pages) pages.Cancel_Button.PerformClick(), Color.Orange)
             Assert.Equal(Color.LightSkyBlue, RightWriterDemo.My.MySettings.Default.UsageColor)
         Finally
             form.Dispose()
@@ -69,11 +60,19 @@ Public Class OptionsTests
     End Sub
 
     ''' <summary>
-    ''' Opens the dialog's colour tab, as a person does before clicking a colour button.
+    ''' Opens Tools > Options; with a usage colour, opens the colour tab first, as a person does,
+    ''' and sets the Usage button's colour as its colour dialog does; then closes it.
     ''' </summary>
-    Private Shared Function ShowColours(ByVal pages As PropertyPages) As PropertyPages
-        pages.TabControl1.SelectedTab = pages.ColorPage
-        Application.DoEvents()
-        Return pages
-    End Function
+    Private Shared Sub ChooseOptions(ByVal form As RightWriterForm, ByVal close As Action(Of PropertyPages), Optional ByVal usage As Color = Nothing)
+        AnswerDialogs(Sub() form.ToolStripMenuItem2.PerformClick(),
+                      Sub(dialog)
+                          Dim pages As PropertyPages = CType(dialog, PropertyPages)
+                          If Not usage.IsEmpty Then
+                              pages.TabControl1.SelectedTab = pages.ColorPage
+                              Application.DoEvents()
+                              pages.SetUsageColor.BackColor = usage
+                          End If
+                          close(pages)
+                      End Sub)
+    End Sub
 End Class

@@ -7,24 +7,8 @@ Public Class SpellCheckTests
         Dim main As RightWriterForm = StartProgram()
         Try
             main.TextToAnalyzeRTB.Text = text
-            Dim pending As New Queue(Of Action(Of SpellCheckForm))(steps)
-            Dim failure As Exception = Nothing
-            Using timer As New Timer With {.Interval = 300}
-                AddHandler timer.Tick,
-                    Sub()
-                        Dim checkForm = Application.OpenForms.OfType(Of SpellCheckForm)().FirstOrDefault()
-                        If checkForm Is Nothing OrElse pending.Count = 0 Then Return
-                        Try
-                            pending.Dequeue()(checkForm)
-                        Catch ex As Exception
-                            failure = ex
-                            checkForm.Close()
-                        End Try
-                    End Sub
-                timer.Start()
-                main.SpellCheckButton.PerformClick()
-            End Using
-            If failure IsNot Nothing Then Throw failure
+            AnswerDialogs(Sub() main.SpellCheckButton.PerformClick(),
+                          Array.ConvertAll(steps, Function(stepOn) New Action(Of Form)(Sub(f) stepOn(CType(f, SpellCheckForm)))))
             Return main.TextToAnalyzeRTB.Text
         Finally
             main.Dispose()

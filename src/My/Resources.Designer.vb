@@ -10,8 +10,6 @@ Namespace My.Resources
 
         Private resourceMan As Global.System.Resources.ResourceManager
 
-        Private resourceCulture As Global.System.Globalization.CultureInfo
-
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
@@ -23,75 +21,66 @@ Namespace My.Resources
             End Get
         End Property
 
-        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-        Friend Property Culture() As Global.System.Globalization.CultureInfo
-            Get
-                Return resourceCulture
-            End Get
-            Set(ByVal value As Global.System.Globalization.CultureInfo)
-                resourceCulture = value
-            End Set
-        End Property
 
         Friend ReadOnly Property bg() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("bg", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("bg")
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property bg_summary() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("bg_summary", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("bg_summary")
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property Paste() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("Paste", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("Paste")
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property Analyze() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("Analyze", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("Analyze")
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property Clear() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("Clear", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("Clear")
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property _Stop() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("_Stop", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("_Stop")
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property Spelling() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("Spelling", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("Spelling")
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property MaximizeMe() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("MaximizeMe", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("MaximizeMe")
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property NormalizeMe() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("NormalizeMe", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("NormalizeMe")
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
