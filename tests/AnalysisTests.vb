@@ -55,7 +55,7 @@ Public Class AnalysisTests
 
     <Fact>
     Public Sub DoSearch1TakesTheTextBetweenThePair()
-        Dim form As New RightWriterForm()
+        Dim form As RightWriterForm = StartProgram()
         Try
             Assert.Equal("utilize", form.DoSearch1("<<* 12. REPLACE utilize BY use *>>", "REPLACE-BY"))
             Assert.Equal("use", form.DoSearch1("<<* 12. REPLACE utilize BY use *>>", "BY-\*{1}>{1}"))
@@ -68,7 +68,7 @@ Public Class AnalysisTests
 
     <Fact>
     Public Sub GetParaGraphCutsTheTextAtTheMarkers()
-        Dim form As New RightWriterForm()
+        Dim form As RightWriterForm = StartProgram()
         Try
             Dim text As String = "One.<<* 1. A *>> Two.<<* 2. B *>><<* 3. C *>> Three."
             Dim markers As Text.RegularExpressions.MatchCollection = form.DoSearch(text, "<<\*.*?\*>>")
@@ -83,7 +83,7 @@ Public Class AnalysisTests
 
     <Fact>
     Public Sub ExtractValueAndMakeGradeTextReadTheSummaryFigures()
-        Dim form As New RightWriterForm()
+        Dim form As RightWriterForm = StartProgram()
         Try
             Dim output As String = "READABILITY INDEX: 7.15" & vbCrLf & "The Fog Index for this document is : 10.34" & vbCrLf
             Assert.Equal("10.34", CallPrivate(form, "ExtractValue", output, "The Fog Index for this document is :.*"))
