@@ -3,7 +3,9 @@
 ' splits the text into words.
 Namespace Analysis
     Public Class TextWords
-        ' Letters and digits, with apostrophes inside a word (can't).
+        ''' <summary>
+        ''' Letters and digits, with apostrophes inside a word (can't).
+        ''' </summary>
         Public Shared ReadOnly Pattern As New Regex("[\p{L}\p{Nd}]+(?:'\p{L}+)*")
     End Class
 End Namespace

@@ -8,7 +8,7 @@ Namespace Dictionary
 
         Private words As WeCantSpell.Hunspell.WordList
 
-        Public Sub New(container As IContainer)
+        Public Sub New(ByVal container As IContainer)
             container.Add(Me)
         End Sub
 
@@ -18,24 +18,26 @@ Namespace Dictionary
 
         Public Sub Initialize()
             words = WeCantSpell.Hunspell.WordList.CreateFromFiles(Path.Combine(DictionaryFolder, DictionaryFile))
-            Dim userPath = Path.Combine(DictionaryFolder, UserFile)
+            Dim userPath As String = Path.Combine(DictionaryFolder, UserFile)
             If File.Exists(userPath) Then
-                For Each word In File.ReadAllLines(userPath)
+                For Each word As String In File.ReadAllLines(userPath)
                     If word <> "" Then words.Add(word)
                 Next
             End If
         End Sub
 
-        Public Function Contains(word As String) As Boolean
+        Public Function Contains(ByVal word As String) As Boolean
             Return words.Check(word)
         End Function
 
-        Public Function Suggest(word As String) As IEnumerable(Of String)
+        Public Function Suggest(ByVal word As String) As IEnumerable(Of String)
             Return words.Suggest(word)
         End Function
 
-        ' Adds the word for good: to the loaded list and to the user file.
-        Public Sub Add(word As String)
+        ''' <summary>
+        ''' Adds the word for good: to the loaded list and to the user file.
+        ''' </summary>
+        Public Sub Add(ByVal word As String)
             words.Add(word)
             File.AppendAllText(Path.Combine(DictionaryFolder, UserFile), word & Environment.NewLine)
         End Sub

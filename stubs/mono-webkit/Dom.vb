@@ -4,22 +4,24 @@
 ' HtmlAgilityPack parses and writes the HTML. Every change tells the engine, which then shows
 ' the new text.
 
-' Base of the engine and the DOM objects: a RealProxy hands each call on its transparent proxy
-' to Answer with the member's name (get_X and set_X for properties, add_X and remove_X for
-' events). A member that nothing calls throws NotSupportedException.
+''' <summary>
+''' Base of the engine and the DOM objects: a RealProxy hands each call on its transparent proxy
+''' to Answer with the member's name (get_X and set_X for properties, add_X and remove_X for
+''' events). A member that nothing calls throws NotSupportedException.
+''' </summary>
 Friend MustInherit Class Dispatcher
     Inherits RealProxy
 
-    Protected Sub New(type As Type)
+    Protected Sub New(ByVal type As Type)
         MyBase.New(type)
     End Sub
 
-    Public Overrides Function Invoke(message As IMessage) As IMessage
+    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
         Dim [call] As IMethodCallMessage = message
         Return New ReturnMessage(Answer([call].MethodName, [call].Args), Nothing, 0, [call].LogicalCallContext, [call])
     End Function
 
-    Protected Overridable Function Answer(name As String, args As Object()) As Object
+    Protected Overridable Function Answer(ByVal name As String, ByVal args As Object()) As Object
         Throw New NotSupportedException(name)
     End Function
 End Class
@@ -30,14 +32,16 @@ Friend MustInherit Class Node
     Friend ReadOnly Browser As Engine
     Friend ReadOnly Html As HtmlNode
 
-    Protected Sub New(type As Type, browser As Engine, html As HtmlNode)
+    Protected Sub New(ByVal type As Type, ByVal browser As Engine, ByVal html As HtmlNode)
         MyBase.New(type)
         Me.Browser = browser
         Me.Html = html
     End Sub
 
-    ' Mono compares and hashes HtmlDocument and HtmlElement objects through Equals and GetHashCode.
-    Protected Overrides Function Answer(name As String, args As Object()) As Object
+    ''' <summary>
+    ''' Mono compares and hashes HtmlDocument and HtmlElement objects through Equals and GetHashCode.
+    ''' </summary>
+    Protected Overrides Function Answer(ByVal name As String, ByVal args As Object()) As Object
         Select Case name
             Case "Equals"
                 Dim other As Node = TryCast(RemotingServices.GetRealProxy(args(0)), Node)
@@ -48,8 +52,10 @@ Friend MustInherit Class Node
         Return MyBase.Answer(name, args)
     End Function
 
-    ' Text set as text, not markup: IE writes a line break in it as <br>.
-    Protected Shared Function Encode(text As String) As String
+    ''' <summary>
+    ''' Text set as text, not markup: IE writes a line break in it as a br element.
+    ''' </summary>
+    Protected Shared Function Encode(ByVal text As String) As String
         Dim markup As String = text.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
         Return markup.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Replace(vbLf, "<br>")
     End Function
@@ -60,8 +66,10 @@ Friend Class Document
 
     Friend ReadOnly Url As String
 
-    ' A page without a body gets an empty one, as a browser gives it.
-    Friend Sub New(browser As Engine, page As HtmlAgilityPack.HtmlDocument, url As String)
+    ''' <summary>
+    ''' A page without a body gets an empty one, as a browser gives it.
+    ''' </summary>
+    Friend Sub New(ByVal browser As Engine, ByVal page As HtmlAgilityPack.HtmlDocument, ByVal url As String)
         MyBase.New(GetType(IDocument), browser, page.DocumentNode)
         Me.Url = url
         If Html.SelectSingleNode("//body") Is Nothing Then
@@ -70,7 +78,7 @@ Friend Class Document
         End If
     End Sub
 
-    Protected Overrides Function Answer(name As String, args As Object()) As Object
+    Protected Overrides Function Answer(ByVal name As String, ByVal args As Object()) As Object
         Select Case name
             Case "get_Url"
                 Return Url
@@ -91,7 +99,7 @@ Friend Class Document
             Case "CreateElement"
                 Return New Element(Browser, Html.OwnerDocument.CreateElement(args(0))).GetTransparentProxy()
             Case "GetElementById"
-                Dim found As HtmlNode = Html.Descendants().FirstOrDefault(Function(n) n.Id = args(0))
+                Dim found As HtmlNode = Html.Descendants().FirstOrDefault(Function(descendant) descendant.Id = args(0))
                 Return If(found Is Nothing, Nothing, New Element(Browser, found).GetTransparentProxy())
         End Select
         Return MyBase.Answer(name, args)
@@ -101,11 +109,11 @@ End Class
 Friend Class Element
     Inherits Node
 
-    Friend Sub New(browser As Engine, html As HtmlNode)
+    Friend Sub New(ByVal browser As Engine, ByVal html As HtmlNode)
         MyBase.New(GetType(IElement), browser, html)
     End Sub
 
-    Protected Overrides Function Answer(name As String, args As Object()) As Object
+    Protected Overrides Function Answer(ByVal name As String, ByVal args As Object()) As Object
         Select Case name
             Case "get_InnerHTML"
                 Return Html.InnerHtml
@@ -123,7 +131,7 @@ Friend Class Element
                 ' The parsed markup takes the element's place in its parent.
                 Dim fragment As New HtmlAgilityPack.HtmlDocument()
                 fragment.LoadHtml(args(0))
-                For Each child In fragment.DocumentNode.ChildNodes.ToList()
+                For Each child As HtmlNode In fragment.DocumentNode.ChildNodes.ToList()
                     Html.ParentNode.InsertBefore(child, Html)
                 Next
                 Html.Remove()

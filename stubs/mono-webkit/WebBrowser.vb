@@ -18,7 +18,7 @@ End Class
 Friend Class EngineAttribute
     Inherits ProxyAttribute
 
-    Public Overrides Function CreateInstance(serverType As Type) As MarshalByRefObject
+    Public Overrides Function CreateInstance(ByVal serverType As Type) As MarshalByRefObject
         Return New Engine().GetTransparentProxy()
     End Function
 End Class
@@ -27,40 +27,56 @@ Friend Class Engine
     Inherits Dispatcher
     Implements IRemotingTypeInfo
 
-    ' The WebBrowser control that Load hands over, and the text view placed in it.
+    ''' <summary>
+    ''' The WebBrowser control that Load hands over.
+    ''' </summary>
     Private host As Control
+    ''' <summary>
+    ''' The text view placed in the WebBrowser control.
+    ''' </summary>
     Private view As RichTextBox
-    ' The shown text is rebuilt from the DOM on a timer tick after the DOM changed.
+    ''' <summary>
+    ''' The shown text is rebuilt from the DOM on a timer tick after the DOM changed.
+    ''' </summary>
     Private WithEvents refresher As Timer
-    ' Link ranges in the shown text: start, length and href.
+    ''' <summary>
+    ''' Link ranges in the shown text: start, length and href.
+    ''' </summary>
     Private ReadOnly links As New List(Of Tuple(Of Integer, Integer, String))
     Private current As Document
     Private loadStarted As LoadStartedEventHandler
     Private loadCommited As LoadCommitedEventHandler
     Private loadFinished As LoadFinishedEventHandler
-    ' Set by the DOM when it changes, and by ScrollIntoView.
+    ''' <summary>
+    ''' Set by the DOM when it changes.
+    ''' </summary>
     Friend Changed As Boolean
+    ''' <summary>
+    ''' Set by ScrollIntoView.
+    ''' </summary>
     Friend ScrollTarget As HtmlNode
 
     Public Sub New()
         MyBase.New(GetType(WebBrowser))
     End Sub
 
-    ' The proxy is also the IWebBrowser and its INavigation.
-    Public Function CanCastTo(fromType As Type, o As Object) As Boolean Implements IRemotingTypeInfo.CanCastTo
+    ''' <summary>
+    ''' The proxy is also the IWebBrowser and its INavigation.
+    ''' </summary>
+    Public Function CanCastTo(ByVal fromType As Type, ByVal instance As Object) As Boolean Implements IRemotingTypeInfo.CanCastTo
         Return fromType Is GetType(IWebBrowser) OrElse fromType Is GetType(INavigation) OrElse fromType.IsAssignableFrom(GetType(WebBrowser))
     End Function
 
     Public Property TypeName As String Implements IRemotingTypeInfo.TypeName
 
-    Public Overrides Function Invoke(message As IMessage) As IMessage
+    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
         If TypeOf message Is IConstructionCallMessage Then
             Return EnterpriseServicesHelper.CreateConstructionReturnMessage(message, GetTransparentProxy())
         End If
         Return MyBase.Invoke(message)
     End Function
 
-    Protected Overrides Function Answer(name As String, args As Object()) As Object
+    Protected Overrides Function Answer(ByVal name As String, ByVal args As Object()) As Object
         Select Case name
             Case "Load"
                 ' Called by the WebBrowser control's constructor with its own window handle.
@@ -102,11 +118,13 @@ Friend Class Engine
         Return Nothing
     End Function
 
-    ' LoadStarted (Mono raises Navigating from it) comes at once; the load itself, with
-    ' LoadCommited and LoadFinished, comes after Go has returned, on the UI thread. A URL that
-    ' only adds a #fragment to the current document, and any URL that is neither about:blank nor
-    ' a local file (http and https: there is no network), loads nothing.
-    Private Sub Go(url As String)
+    ''' <summary>
+    ''' LoadStarted (Mono raises Navigating from it) comes at once; the load itself, with
+    ''' LoadCommited and LoadFinished, comes after Go has returned, on the UI thread. A URL that
+    ''' only adds a #fragment to the current document, and any URL that is neither about:blank nor
+    ''' a local file (http and https: there is no network), loads nothing.
+    ''' </summary>
+    Private Sub Go(ByVal url As String)
         Dim address As String = url
         If Not Regex.IsMatch(url, "^[A-Za-z][A-Za-z0-9+.-]+:") Then
             address = New Uri(Path.GetFullPath(url.Replace("\"c, "/"c))).AbsoluteUri
@@ -121,13 +139,15 @@ Friend Class Engine
         host.BeginInvoke(New MethodInvoker(Sub() Open(address)))
     End Sub
 
-    ' Mono's WebBrowser drops its document on LoadStarted and on Refresh, and takes it back only
-    ' on LoadFinished; when nothing is loaded, it is told that the current one stays.
+    ''' <summary>
+    ''' Mono's WebBrowser drops its document on LoadStarted and on Refresh, and takes it back only
+    ''' on LoadFinished; when nothing is loaded, it is told that the current one stays.
+    ''' </summary>
     Private Sub KeepDocument()
         GetType(WebBrowserBase).GetField("documentReady", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(host, True)
     End Sub
 
-    Private Sub Open(address As String)
+    Private Sub Open(ByVal address As String)
         Dim page As New HtmlAgilityPack.HtmlDocument()
         If address = "about:blank" Then
             page.LoadHtml("<html><head></head><body></body></html>")
@@ -141,10 +161,12 @@ Friend Class Engine
         If loadFinished IsNot Nothing Then loadFinished(GetTransparentProxy(), New LoadFinishedEventArgs(address))
     End Sub
 
-    ' A click on a link navigates through Go, so the control raises Navigating for it.
-    Private Sub ViewClicked(sender As Object, e As MouseEventArgs)
+    ''' <summary>
+    ''' A click on a link navigates through Go, so the control raises Navigating for it.
+    ''' </summary>
+    Private Sub ViewClicked(ByVal sender As Object, ByVal e As MouseEventArgs)
         Dim index As Integer = view.GetCharIndexFromPosition(e.Location)
-        For Each link In links
+        For Each link As Tuple(Of Integer, Integer, String) In links
             If index >= link.Item1 AndAlso index < link.Item1 + link.Item2 Then
                 Dim target As Uri = Nothing
                 If Uri.TryCreate(New Uri(current.Url), link.Item3, target) Then Go(target.AbsoluteUri)
@@ -153,7 +175,7 @@ Friend Class Engine
         Next
     End Sub
 
-    Private Sub refresher_Tick(sender As Object, e As EventArgs) Handles refresher.Tick
+    Private Sub refresher_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles refresher.Tick
         If Not Changed OrElse current Is Nothing Then Return
         Changed = False
         Dim text As New StringBuilder()
@@ -161,7 +183,7 @@ Friend Class Engine
         links.Clear()
         Write(current.Html, text, scrollAt)
         view.Text = text.ToString()
-        For Each link In links
+        For Each link As Tuple(Of Integer, Integer, String) In links
             view.Select(link.Item1, link.Item2)
             view.SelectionColor = Color.Blue
         Next
@@ -169,24 +191,26 @@ Friend Class Engine
         view.ScrollToCaret()
     End Sub
 
-    Private Shared ReadOnly Hidden As String() = {"head", "title", "script", "style"}
-    Private Shared ReadOnly Blocks As String() = {"p", "div", "hr", "h1", "h2", "h3", "h4", "h5", "h6", "ul", "ol", "li", "table", "tr", "pre", "blockquote", "center", "dl", "dt", "dd"}
+    Private Shared ReadOnly hidden As String() = {"head", "title", "script", "style"}
+    Private Shared ReadOnly blocks As String() = {"p", "div", "hr", "h1", "h2", "h3", "h4", "h5", "h6", "ul", "ol", "li", "table", "tr", "pre", "blockquote", "center", "dl", "dt", "dd"}
 
-    ' Appends the node's text: whitespace collapsed, block elements on lines of their own, a
-    ' line break for br. Elements hidden with display:none (the report's tooltip data) are left out.
-    Private Sub Write(node As HtmlNode, text As StringBuilder, ByRef scrollAt As Integer)
+    ''' <summary>
+    ''' Appends the node's text: whitespace collapsed, block elements on lines of their own, a
+    ''' line break for br. Elements hidden with display:none (the report's tooltip data) are left out.
+    ''' </summary>
+    Private Sub Write(ByVal node As HtmlNode, ByVal text As StringBuilder, ByRef scrollAt As Integer)
         If node Is ScrollTarget Then scrollAt = text.Length
         If node.NodeType = HtmlNodeType.Text Then
             Dim words As String = Regex.Replace(HtmlEntity.DeEntitize(node.InnerText), "\s+", " ")
             If text.Length = 0 OrElse text(text.Length - 1) = vbLf Then words = words.TrimStart()
             text.Append(words)
         ElseIf node.NodeType = HtmlNodeType.Element OrElse node.NodeType = HtmlNodeType.Document Then
-            If Hidden.Contains(node.Name) OrElse node.GetAttributeValue("style", "").Replace(" ", "").ToLower().Contains("display:none") Then Return
-            Dim block As Boolean = Blocks.Contains(node.Name)
+            If hidden.Contains(node.Name) OrElse node.GetAttributeValue("style", "").Replace(" ", "").ToLower().Contains("display:none") Then Return
+            Dim block As Boolean = blocks.Contains(node.Name)
             If node.Name = "br" Then text.Append(vbLf)
             If block Then EndLine(text)
             Dim start As Integer = text.Length
-            For Each child In node.ChildNodes
+            For Each child As HtmlNode In node.ChildNodes
                 Write(child, text, scrollAt)
             Next
             If node.Name = "a" AndAlso node.Attributes("href") IsNot Nothing Then links.Add(Tuple.Create(start, text.Length - start, node.GetAttributeValue("href", "")))
@@ -195,7 +219,7 @@ Friend Class Engine
         End If
     End Sub
 
-    Private Shared Sub EndLine(text As StringBuilder)
+    Private Shared Sub EndLine(ByVal text As StringBuilder)
         If text.Length > 0 AndAlso text(text.Length - 1) <> vbLf Then text.Append(vbLf)
     End Sub
 End Class
