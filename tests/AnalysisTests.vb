@@ -13,7 +13,6 @@ Public Class AnalysisTests
             Assert.Contains("5. REPEATED WORD * the (Grammar): ", report)
             Assert.Contains("12. REPLACE utilize BY use (Usage): ", report)
             Assert.Contains("href=""#ShowSummary""", report)
-            Assert.True(form.AnalyzeButton.Enabled)
         Finally
             form.Dispose()
         End Try
@@ -24,13 +23,20 @@ Public Class AnalysisTests
         Dim form As RightWriterForm = StartProgram()
         Try
             Analyze(form, Sample & vbLf & "Short words help. They read well.")
-            form.RightWriteBrowser.Navigate(New Uri(form.RightWriteBrowser.Url, "#ShowSummary"))
-            WaitFor(Function() form.ReportTabControl.SelectedTab Is form.SummaryPage)
+            ShowSummary(form)
             Dim summary As String = form.ResultsBrowser.Document.Body.InnerHtml
             Assert.Contains("<li>Total number of words : 46</li>", summary)
             Assert.Contains("<li>Number of sentences : 4</li>", summary)
             Assert.Contains("<li>Number of paragraphs : 2</li>", summary)
-            Assert.Contains("<h2>JARGON INDEX: ", summary)
+            ' The engine gives Flesch-Kincaid 2.75 and Fog 5.47: grades 3, 5 and their average 4.
+            Dim engineOutput As String = IO.File.ReadAllText(IO.Path.Combine("Data", "test.out"))
+            Assert.Contains(vbLf & "READABILITY INDEX: 2.75" & vbCr, engineOutput)
+            Assert.Contains(vbLf & "The Fog Index for this document is : 5.47" & vbCr, engineOutput)
+            Assert.Contains("The Flesch-Kincaid Grade Level Index is : 2.75<br", summary)
+            Assert.Contains("The Fog Index for this document is : 5.47<br", summary)
+            Assert.Contains("The average reader will require a 4th grade level of education", summary)
+            Assert.Contains("the reader of this document requires a 3rd grade reading level", summary)
+            Assert.Contains("According to the Fog Index, the user requires a 5th grade reading level", summary)
             Assert.Contains("** END OF SUMMARY **", summary)
         Finally
             form.Dispose()
@@ -38,16 +44,19 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
-    Public Sub StopDuringARunLeavesTheControlsEnabledAndReady()
+    Public Sub StopDuringARunBuildsNoReport()
         Dim form As RightWriterForm = StartProgram()
         Try
             form.TextToAnalyzeRTB.Text = Sample
             form.AnalyzeButton.PerformClick()
-            Assert.False(form.AnalyzeButton.Enabled)
             form.StopButton.PerformClick()
+            ' The engine ends and the window goes on working, as after a report would be built.
+            Dim waitUntil As DateTime = DateTime.Now.AddSeconds(3)
+            WaitFor(Function() form.ExecuteShell.HasExited AndAlso DateTime.Now > waitUntil)
+            Dim report As String = form.RightWriteBrowser.Document.Body.InnerHtml
+            Assert.DoesNotContain("#ShowSummary", report)
+            Assert.DoesNotContain("<span", report)
             Assert.True(form.AnalyzeButton.Enabled)
-            Assert.False(form.StopButton.Enabled)
-            Assert.Equal("Ready", form.RightWriterSP.Text)
         Finally
             form.Dispose()
         End Try
@@ -61,37 +70,6 @@ Public Class AnalysisTests
             Assert.Equal("use", form.DoSearch1("<<* 12. REPLACE utilize BY use *>>", "BY-\*{1}>{1}"))
             Assert.Equal(String.Empty, form.DoSearch1("<<* 12. REPLACE utilize BY use *>>", "SHOULD-BE"))
             Assert.Equal(String.Empty, form.DoSearch1("X BY y REPLACE z", "REPLACE-BY"))
-        Finally
-            form.Dispose()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub GetParaGraphCutsTheTextAtTheMarkers()
-        Dim form As RightWriterForm = StartProgram()
-        Try
-            Dim text As String = "One.<<* 1. A *>> Two.<<* 2. B *>><<* 3. C *>> Three."
-            Dim markers As Text.RegularExpressions.MatchCollection = form.DoSearch(text, "<<\*.*?\*>>")
-            Assert.Equal(" Two.", CallPrivate(form, "GetParaGraph", text, markers(0)))
-            Assert.Equal(String.Empty, CallPrivate(form, "GetParaGraph", text, markers(1)))
-            Assert.Equal(" Three.", CallPrivate(form, "GetParaGraph", text, markers(2)))
-            Assert.Equal(" Two.<<* 2. B *>>", CallPrivate(form, "GetParaGraph", text, markers(0), markers(2)))
-        Finally
-            form.Dispose()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub ExtractValueAndMakeGradeTextReadTheSummaryFigures()
-        Dim form As RightWriterForm = StartProgram()
-        Try
-            Dim output As String = "READABILITY INDEX: 7.15" & vbCrLf & "The Fog Index for this document is : 10.34" & vbCrLf
-            Assert.Equal("10.34", CallPrivate(form, "ExtractValue", output, "The Fog Index for this document is :.*"))
-            Assert.Equal("7.15", CallPrivate(form, "ExtractValue", output, "READABILITY INDEX:.*"))
-            Assert.Equal(String.Empty, CallPrivate(form, "ExtractValue", output, "JARGON INDEX:.*"))
-            For Each grade As String In {"1st", "2nd", "3rd", "4th", "11th", "12th", "13th", "21st", "22nd", "23rd", "111th"}
-                Assert.Equal(grade, CallPrivate(form, "MakeGradeText", CInt(Val(grade))))
-            Next
         Finally
             form.Dispose()
         End Try

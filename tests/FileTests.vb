@@ -26,8 +26,7 @@ Public Class FileTests
         Dim form As RightWriterForm = StartProgram()
         Try
             Analyze(form, "We utilize the new tools in order to save time.")
-            form.RightWriteBrowser.Navigate(New Uri(form.RightWriteBrowser.Url, "#ShowSummary"))
-            WaitFor(Function() form.ReportTabControl.SelectedTab Is form.SummaryPage)
+            ShowSummary(form)
             AnswerDialogs(Sub() form.SaveToolStripMenuItem.PerformClick(), Sub(dialog) ChooseFile(dialog, reportFile))
             Assert.Equal("saved.rwa", form.StatusCurrentAnalysisReport.Text)
 
@@ -53,13 +52,19 @@ Public Class FileTests
         IO.File.WriteAllText(notReport, "just some notes")
         Dim form As RightWriterForm = StartProgram()
         Try
-            Dim message As Form = Nothing
+            Analyze(form, "We utilize the new tools.")
+            ShowSummary(form)
+            Dim report As String = form.RightWriteBrowser.Document.Body.InnerHtml
+            Dim summary As String = form.ResultsBrowser.Document.Body.InnerHtml
+            Dim message As String = Nothing
             AnswerDialogs(Sub() form.OpenAnalysisFileMenuItem.PerformClick(), Sub(dialog) ChooseFile(dialog, notReport),
                           Sub(box)
-                              message = box
+                              message = DialogText(box)
                               box.Close()
                           End Sub)
-            Assert.NotNull(message)
+            Assert.StartsWith("There is an error in XML document", message)
+            Assert.Equal(report, form.RightWriteBrowser.Document.Body.InnerHtml)
+            Assert.Equal(summary, form.ResultsBrowser.Document.Body.InnerHtml)
             Assert.Equal(String.Empty, form.StatusCurrentAnalysisReport.Text)
         Finally
             form.Dispose()

@@ -52,7 +52,7 @@ Public Class OptionsTests
                               AllControls(dialog).OfType(Of Button)().First(Function(button) button.Text = "OK").PerformClick()
                           End Sub)
             Analyze(form, "We utilize the new tools.")
-            Assert.StartsWith("font-family:DejaVu Sans; font-size:14pt;", form.RightWriteBrowser.Document.Body.Style)
+            Assert.Contains("style=""font-family:DejaVu Sans; font-size:14pt;", form.RightWriteBrowser.Document.Body.OuterHtml)
         Finally
             form.Dispose()
             RightWriterDemo.My.MySettings.Default.Reset()

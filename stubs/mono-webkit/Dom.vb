@@ -80,8 +80,6 @@ Friend Class Document
 
     Protected Overrides Function Answer(ByVal name As String, ByVal args As Object()) As Object
         Select Case name
-            Case "get_Url"
-                Return Url
             Case "get_Body"
                 Return New Element(Browser, Html.SelectSingleNode("//body")).GetTransparentProxy()
             Case "get_Title"
@@ -119,8 +117,6 @@ Friend Class Element
                 Return Html.InnerHtml
             Case "get_OuterHTML"
                 Return Html.OuterHtml
-            Case "get_Style"
-                Return Html.GetAttributeValue("style", "")
             Case "GetAttribute"
                 ' A missing attribute reads as "", as in HtmlElement.GetAttribute.
                 Dim attribute As HtmlAttribute = Html.Attributes(args(0))

@@ -55,6 +55,10 @@ Friend Class Engine
     ''' Set by ScrollIntoView.
     ''' </summary>
     Friend ScrollTarget As HtmlNode
+    ''' <summary>
+    ''' Set while a page that Go asked for waits for Open.
+    ''' </summary>
+    Private loading As Boolean
 
     Public Sub New()
         MyBase.New(GetType(WebBrowser))
@@ -101,7 +105,8 @@ Friend Class Engine
                 Go(args(0))
             Case "Reload"
                 ' Mono's WebBrowser reloads whenever the control's Enabled changes (its Refresh);
-                ' the stand-in redraws the view and keeps the DOM that the program has built.
+                ' the stand-in redraws the view and keeps the DOM that the program has built, or
+                ' the page still loading.
                 Changed = True
                 KeepDocument()
             Case "add_LoadStarted"
@@ -136,18 +141,22 @@ Friend Class Engine
             KeepDocument()
             Return
         End If
+        loading = True
         host.BeginInvoke(New MethodInvoker(Sub() Open(address)))
     End Sub
 
     ''' <summary>
     ''' Mono's WebBrowser drops its document on LoadStarted and on Refresh, and takes it back only
-    ''' on LoadFinished; when nothing is loaded, it is told that the current one stays.
+    ''' on LoadFinished; when nothing is loading, it is told that the current one stays. While a
+    ''' page is loading, the old document must not come back, or the program builds on it.
     ''' </summary>
     Private Sub KeepDocument()
+        If loading Then Return
         GetType(WebBrowserBase).GetField("documentReady", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(host, True)
     End Sub
 
     Private Sub Open(ByVal address As String)
+        loading = False
         Dim page As New HtmlAgilityPack.HtmlDocument()
         If address = "about:blank" Then
             page.LoadHtml("<html><head></head><body></body></html>")
