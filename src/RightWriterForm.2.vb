@@ -38,12 +38,12 @@ Partial Public Class RightWriterForm
                 UpdateStatus(ex.Message)
             End Try
         ElseIf e.Url.Scheme = "file" And isTextFile(e.Url.PathAndQuery) Then
-            TextToAnalyzeRTB.LoadFile(e.Url.PathAndQuery, RichTextBoxStreamType.PlainText)
+            TextToAnalyzeRTB.LoadFile(e.Url.LocalPath, RichTextBoxStreamType.PlainText)
             e.Cancel = True
             ReportTabControl.SelectedTab = InputPage
         ElseIf e.Url.Scheme = "file" And isRwaFile(e.Url.PathAndQuery) Then
             ClearScreen()
-            OpenSavedAnalysisFile("default.rwa", sender, Nothing)
+            OpenSavedAnalysisFile(e.Url.LocalPath, sender, Nothing)
             e.Cancel = True
             ReportTabControl.SelectedTab = InputPage
         Else

@@ -31,12 +31,12 @@ Partial Public Class RightWriterForm
         End If
         Try
             Dim resultStr As String
-            Dim rt As New System.Windows.Forms.RichTextBox
             ' The analyser output is read as plain text through a throwaway RichTextBox. A read
             ' failure reaches the Catch while Output is still empty.
-            rt.LoadFile(DataPath + "\test.out", RichTextBoxStreamType.PlainText)
-            resultStr = rt.Text
-            rt.Dispose()
+            Using rt As New System.Windows.Forms.RichTextBox
+                rt.LoadFile(DataPath + "\test.out", RichTextBoxStreamType.PlainText)
+                resultStr = rt.Text
+            End Using
             Output =
             "<!DOCTYPE html PUBLIC ""-//W3C//DTD XHTML 1.1//EN"" ""http://www.w3.org/TR/xhtml11/DTD/xhtml11.dtd"">" &
             Environment.NewLine &
@@ -173,9 +173,8 @@ Partial Public Class RightWriterForm
             Output += Environment.NewLine & "<h2>STRENGTH INDEX: " & (CDbl(strengthIndex) / 1 * 100).ToString & "% </h2>"
             Output += Environment.NewLine & "<blockquote>"
 
-            ' If a marker is missing, the error text goes into the report and startMatch/endMatch
-            ' keep their Word Statistics values, so the strength block and the descriptive value
-            ' below are read from those older bounds.
+            ' If a marker is missing, the error text goes into the report and the summary ends
+            ' there, through the outer Catch.
             Try
                 ' The marker is matched literally, including its run of spaces, so it must match
                 ' the analyser output character for character.
@@ -183,6 +182,7 @@ Partial Public Class RightWriterForm
                 endMatch = Me.DoSearch(resultStr, "DESCRIPTIVE INDEX:.*")(0)
             Catch ex As Exception
                 Output += Environment.NewLine & ex.Message & " : " & ex.StackTrace
+                Throw
             End Try
             ' The text before the first colon becomes the bold heading, and the text after it
             ' holds the dash-separated recommendations.

@@ -196,7 +196,7 @@ Partial Public Class RightWriterForm
                                 If searchResult = String.Empty Then
                                     searchResult = DoSearch1(codeMatch.Value, "SHOULD-BE")
                                     If searchResult = String.Empty Then
-                                        searchResult = DoSearch1(codeMatch.Value, "AFTER-?")
+                                        searchResult = DoSearch1(codeMatch.Value, "AFTER-\?")
                                         If searchResult = String.Empty Then
                                             searchResult = DoSearch1(codeMatch.Value, "BY-\*{1}>{1}")
                                             If searchResult = String.Empty Then
@@ -298,7 +298,7 @@ Partial Public Class RightWriterForm
                                     Dim hiddenSpan As HtmlElement = MakeHiddenSpan(codeMatch.Value, codeMatch.Index)
                                     hiddenDiv.InnerHtml = hiddenSpan.OuterHtml
                                     RightWriteBrowser.Document.Body.AppendChild(hiddenDiv)
-                                    If paraElement.InnerHtml.IndexOf(codedText) <> position Then codedText = codedText.Trim()
+                                    If paraElement.InnerHtml.IndexOf(codedText, position) <> position Then codedText = codedText.Trim()
                                     ' The removed length equals the matched text's length. For
                                     ' example, " word" at position 10 removes characters 10 to 14
                                     ' and puts the span in their place.
@@ -586,12 +586,12 @@ Partial Public Class RightWriterForm
         Else
             Try
                 Dim fileText As String
-                Dim reader As New RichTextBox()
                 ' The file is read through a RichTextBox in plain-text mode and disposed straight
                 ' after.
-                reader.LoadFile(DataPath & "\test.out", RichTextBoxStreamType.PlainText)
-                fileText = reader.Text
-                reader.Dispose()
+                Using reader As New RichTextBox()
+                    reader.LoadFile(DataPath & "\test.out", RichTextBoxStreamType.PlainText)
+                    fileText = reader.Text
+                End Using
                 result = fileText
             Catch ex As IOException
                 ' On a missing file the error message is returned as the text and then parsed as

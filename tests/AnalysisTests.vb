@@ -13,6 +13,9 @@ Public Class AnalysisTests
             Assert.Contains("5. REPEATED WORD * the (Grammar): ", report)
             Assert.Contains("12. REPLACE utilize BY use (Usage): ", report)
             Assert.Contains("href=""#ShowSummary""", report)
+
+            ' The lone "i" is marked in place, though " i" also starts "is" before it.
+            Assert.Matches("true that<span [^>]*TagToTip\('code\d+'\)[^>]*> i</span> like it\.", Analyze(form, "It is true that i like it."))
         Finally
             form.Dispose()
         End Try
@@ -57,6 +60,19 @@ Public Class AnalysisTests
             Assert.DoesNotContain("#ShowSummary", report)
             Assert.DoesNotContain("<span", report)
             Assert.True(form.AnalyzeButton.Enabled)
+        Finally
+            form.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ACodeThatAsksForACommaAfterAWordMarksTheWord()
+        Dim form As RightWriterForm = StartProgram()
+        Try
+            IO.File.WriteAllText(IO.Path.Combine("Data", "test.out"), "Add a comma. However we left.<<* 10. PUT A COMMA AFTER However? *>>" & vbCrLf & "<<** SUMMARY **>>" & vbCrLf)
+            form.RightWriteBrowser.Navigate(IO.Path.Combine(Application.StartupPath, "test.htm"))
+            WaitFor(Function() form.RightWriteBrowser.Document IsNot Nothing AndAlso form.RightWriteBrowser.Document.Body.InnerHtml.Contains("#ShowSummary"))
+            Assert.Matches("comma\. <span [^>]*>However</span> we left", form.RightWriteBrowser.Document.Body.InnerHtml)
         Finally
             form.Dispose()
         End Try

@@ -14,6 +14,12 @@ Public Class FileTests
             AnswerDialogs(Sub() form.OpenTextFileToolStripMenuItem.PerformClick(), Sub(dialog) ChooseFile(dialog, textFile))
             Assert.Equal("Dear reader, this text comes from a file.", form.TextToAnalyzeRTB.Text)
             Assert.Same(form.InputPage, form.ReportTabControl.SelectedTab)
+
+            ' A link in the report to a text file whose name has a space loads it the same way.
+            Dim linkedFile As String = IO.Path.Combine(folder, "my letter.txt")
+            IO.File.WriteAllText(linkedFile, "This text comes from a link.")
+            form.RightWriteBrowser.Navigate(New Uri(linkedFile).AbsoluteUri)
+            Assert.Equal("This text comes from a link.", form.TextToAnalyzeRTB.Text)
         Finally
             form.Dispose()
         End Try
@@ -38,6 +44,13 @@ Public Class FileTests
             Assert.Same(form.InputPage, form.ReportTabControl.SelectedTab)
 
             AnswerDialogs(Sub() form.OpenAnalysisFileMenuItem.PerformClick(), Sub(dialog) ChooseFile(dialog, reportFile))
+            WaitFor(Function() form.ResultsBrowser.Document IsNot Nothing AndAlso form.ResultsBrowser.Document.Body.InnerHtml.Contains("<li>Total number of words : 10</li>"))
+            Assert.Contains(">utilize</span>", form.RightWriteBrowser.Document.Body.InnerHtml)
+            Assert.Equal("saved.rwa", form.StatusCurrentAnalysisReport.Text)
+
+            ' A link in the report to the saved report opens that report too.
+            form.ClearButton.PerformClick()
+            form.RightWriteBrowser.Navigate(New Uri(reportFile).AbsoluteUri)
             WaitFor(Function() form.ResultsBrowser.Document IsNot Nothing AndAlso form.ResultsBrowser.Document.Body.InnerHtml.Contains("<li>Total number of words : 10</li>"))
             Assert.Contains(">utilize</span>", form.RightWriteBrowser.Document.Body.InnerHtml)
             Assert.Equal("saved.rwa", form.StatusCurrentAnalysisReport.Text)

@@ -12,6 +12,7 @@ Namespace My
                             My.Computer.FileSystem.DeleteFile(foundFile)
                         End If
                     Catch ex As UnauthorizedAccessException
+                    Catch ex As System.IO.IOException
                     End Try
                 Next
             End If
@@ -36,7 +37,7 @@ Namespace My
 
         Private Sub MyApplication_UnhandledException(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
             If e.Exception IsNot Nothing Then
-                MessageBox.Show("RightWriter 5.1 has experienced an unhandled exception:" & vbCrLf & e.Exception.Message & vbCrLf & e.Exception.StackTrace, My.Application.ApplicationContext.MainForm.Text)
+                MessageBox.Show("RightWriter 5.1 has experienced an unhandled exception:" & vbCrLf & e.Exception.Message & vbCrLf & e.Exception.StackTrace, If(My.Application.ApplicationContext.MainForm Is Nothing, "RightWriter", My.Application.ApplicationContext.MainForm.Text))
                 ' Keeps the application running after the message instead of closing it.
                 e.ExitApplication = False
             End If

@@ -59,6 +59,10 @@ Friend Class Engine
     ''' Set while a page that Go asked for waits for Open.
     ''' </summary>
     Private loading As Boolean
+    ''' <summary>
+    ''' The Navigating arguments of each Go still raising LoadStarted, the innermost last.
+    ''' </summary>
+    Private ReadOnly navigations As New List(Of WebBrowserNavigatingEventArgs)
 
     Public Sub New()
         MyBase.New(GetType(WebBrowser))
@@ -90,6 +94,8 @@ Friend Class Engine
                 ' The control's own context menu (the program's Show Html...) shows over the view.
                 view.ContextMenuStrip = host.ContextMenuStrip
                 host.Controls.Add(view)
+                ' Subscribed before the program's handlers, so it sees each Navigating first.
+                AddHandler DirectCast(host, System.Windows.Forms.WebBrowser).Navigating, AddressOf HostNavigating
                 refresher = New Timer With {.Interval = 250, .Enabled = True}
                 Return True
             Case "Shutdown"
@@ -125,23 +131,30 @@ Friend Class Engine
 
     ''' <summary>
     ''' LoadStarted (Mono raises Navigating from it) comes at once; the load itself, with
-    ''' LoadCommited and LoadFinished, comes after Go has returned, on the UI thread. A URL that
-    ''' only adds a #fragment to the current document, and any URL that is neither about:blank nor
-    ''' a local file (http and https: there is no network), loads nothing.
+    ''' LoadCommited and LoadFinished, comes after Go has returned, on the UI thread. A
+    ''' navigation that Navigating cancels, a URL that only adds a #fragment to the current
+    ''' document, and any URL that is neither about:blank nor a local file (http and https: there
+    ''' is no network), loads nothing.
     ''' </summary>
     Private Sub Go(ByVal url As String)
         Dim address As String = url
         If Not Regex.IsMatch(url, "^[A-Za-z][A-Za-z0-9+.-]+:") Then
             address = New Uri(Path.GetFullPath(url.Replace("\"c, "/"c))).AbsoluteUri
         End If
+        Dim depth As Integer = navigations.Count
         If loadStarted IsNot Nothing Then loadStarted(GetTransparentProxy(), New LoadStartedEventArgs(address, ""))
+        Dim canceled As Boolean = navigations.Count > depth AndAlso navigations(depth).Cancel
+        navigations.RemoveRange(depth, navigations.Count - depth)
         Dim sameDocument As Boolean = current IsNot Nothing AndAlso address.Contains("#") AndAlso
             address.Split("#"c)(0) = current.Url.Split("#"c)(0)
-        If sameDocument OrElse Not (address = "about:blank" OrElse address.StartsWith("file:")) Then
+        If canceled OrElse sameDocument OrElse Not (address = "about:blank" OrElse address.StartsWith("file:")) Then
             KeepDocument()
             Return
         End If
         loading = True
+        ' The document that Navigating kept goes until the new page has loaded.
+        GetType(WebBrowserBase).GetField("documentReady", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(host, False)
+        GetType(System.Windows.Forms.WebBrowser).GetField("document", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(host, Nothing)
         host.BeginInvoke(New MethodInvoker(Sub() Open(address)))
     End Sub
 
@@ -153,6 +166,15 @@ Friend Class Engine
     Private Sub KeepDocument()
         If loading Then Return
         GetType(WebBrowserBase).GetField("documentReady", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(host, True)
+    End Sub
+
+    ''' <summary>
+    ''' Mono drops the document before Navigating; a browser keeps it until the new page loads,
+    ''' so the program's handlers can still change it.
+    ''' </summary>
+    Private Sub HostNavigating(ByVal sender As Object, ByVal e As WebBrowserNavigatingEventArgs)
+        navigations.Add(e)
+        KeepDocument()
     End Sub
 
     Private Sub Open(ByVal address As String)
