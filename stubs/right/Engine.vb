@@ -3,7 +3,7 @@
 ' the style rules in RWCONFIG.DCT (General/Business values when that file is missing), writes the
 ' text back with a <<* N. ... *>> marker after each sentence for every rule the sentence breaks,
 ' and then a <<** SUMMARY **>> of figures computed from the text, in the layout that
-' RightWriterForm.vb and RightWriterForm.3.vb parse.
+' RightWriterForm.vb and RightWriterForm.SummaryPage.vb parse.
 Module Engine
 
     ''' <summary>
@@ -175,7 +175,7 @@ Module Engine
     End Function
 
     ''' <summary>
-    ''' The summary: line texts and spacing match the searches in RightWriterForm.3.vb.
+    ''' The summary: line texts and spacing match the searches in RightWriterForm.SummaryPage.vb.
     ''' </summary>
     Private Sub WriteSummary(ByVal out As StringBuilder)
         Dim newLine As String = vbCrLf
