@@ -34,7 +34,7 @@ Partial Class PropertyPages
         Me.ColorPage = New System.Windows.Forms.TabPage
         Me.TableLayoutPanel2 = New System.Windows.Forms.TableLayoutPanel
         Me.SetParagraphBackColor = New System.Windows.Forms.Button
-        Me.SetFlechKincaidColor = New System.Windows.Forms.Button
+        Me.SetFleschKincaidColor = New System.Windows.Forms.Button
         Me.SetFogColor = New System.Windows.Forms.Button
         Me.SetRelativeStrengthColor = New System.Windows.Forms.Button
         Me.SetDescriptiveIndexColor = New System.Windows.Forms.Button
@@ -184,7 +184,7 @@ Partial Class PropertyPages
         Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 16.66667!))
         Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 16.66667!))
         Me.TableLayoutPanel2.Controls.Add(Me.SetParagraphBackColor, 0, 1)
-        Me.TableLayoutPanel2.Controls.Add(Me.SetFlechKincaidColor, 1, 1)
+        Me.TableLayoutPanel2.Controls.Add(Me.SetFleschKincaidColor, 1, 1)
         Me.TableLayoutPanel2.Controls.Add(Me.SetFogColor, 4, 1)
         Me.TableLayoutPanel2.Controls.Add(Me.SetRelativeStrengthColor, 3, 1)
         Me.TableLayoutPanel2.Controls.Add(Me.SetDescriptiveIndexColor, 2, 1)
@@ -220,21 +220,21 @@ Partial Class PropertyPages
         Me.SetParagraphBackColor.Text = "Paragraph"
         Me.SetParagraphBackColor.UseVisualStyleBackColor = False
         '
-        'SetFlechKincaidColor
+        'SetFleschKincaidColor
         '
-        Me.SetFlechKincaidColor.AutoSize = True
-        Me.SetFlechKincaidColor.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
-        Me.SetFlechKincaidColor.BackColor = My.MySettings.Default.Flesh_Kincaid_BackColor
-        Me.SetFlechKincaidColor.DataBindings.Add(New System.Windows.Forms.Binding("BackColor", My.MySettings.Default, "Flesh_Kincaid_BackColor", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
-        Me.SetFlechKincaidColor.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.SetFlechKincaidColor.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.SetFlechKincaidColor.ForeColor = System.Drawing.SystemColors.ControlLightLight
-        Me.SetFlechKincaidColor.Location = New System.Drawing.Point(109, 119)
-        Me.SetFlechKincaidColor.Name = "SetFlechKincaidColor"
-        Me.SetFlechKincaidColor.Size = New System.Drawing.Size(100, 111)
-        Me.SetFlechKincaidColor.TabIndex = 11
-        Me.SetFlechKincaidColor.Text = "Flesch-Kincaid"
-        Me.SetFlechKincaidColor.UseVisualStyleBackColor = False
+        Me.SetFleschKincaidColor.AutoSize = True
+        Me.SetFleschKincaidColor.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
+        Me.SetFleschKincaidColor.BackColor = My.MySettings.Default.Flesh_Kincaid_BackColor
+        Me.SetFleschKincaidColor.DataBindings.Add(New System.Windows.Forms.Binding("BackColor", My.MySettings.Default, "Flesh_Kincaid_BackColor", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
+        Me.SetFleschKincaidColor.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.SetFleschKincaidColor.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SetFleschKincaidColor.ForeColor = System.Drawing.SystemColors.ControlLightLight
+        Me.SetFleschKincaidColor.Location = New System.Drawing.Point(109, 119)
+        Me.SetFleschKincaidColor.Name = "SetFleschKincaidColor"
+        Me.SetFleschKincaidColor.Size = New System.Drawing.Size(100, 111)
+        Me.SetFleschKincaidColor.TabIndex = 11
+        Me.SetFleschKincaidColor.Text = "Flesch-Kincaid"
+        Me.SetFleschKincaidColor.UseVisualStyleBackColor = False
         '
         'SetFogColor
         '
@@ -446,7 +446,7 @@ Partial Class PropertyPages
     Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents SetJargonIndexColor As System.Windows.Forms.Button
     Friend WithEvents SetDescriptiveIndexColor As System.Windows.Forms.Button
-    Friend WithEvents SetFlechKincaidColor As System.Windows.Forms.Button
+    Friend WithEvents SetFleschKincaidColor As System.Windows.Forms.Button
     Friend WithEvents SetFogColor As System.Windows.Forms.Button
     Friend WithEvents SetRelativeStrengthColor As System.Windows.Forms.Button
     Friend WithEvents WritingStylePage As System.Windows.Forms.TabPage

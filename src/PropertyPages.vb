@@ -30,7 +30,7 @@ Public Class PropertyPages
         Me.Close()
     End Sub
 
-    Private Sub SetColor(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetUsageColor.Click, SetStyleColor.Click, SetPunctuationColor.Click, SetGrammarColor.Click, SetCapitalizationColor.Click, SetFlechKincaidColor.Click, SetFogColor.Click, SetRelativeStrengthColor.Click, SetDescriptiveIndexColor.Click, SetParagraphBackColor.Click, SetJargonIndexColor.Click
+    Private Sub SetColor(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetUsageColor.Click, SetStyleColor.Click, SetPunctuationColor.Click, SetGrammarColor.Click, SetCapitalizationColor.Click, SetFleschKincaidColor.Click, SetFogColor.Click, SetRelativeStrengthColor.Click, SetDescriptiveIndexColor.Click, SetParagraphBackColor.Click, SetJargonIndexColor.Click
         Dim colorPane As New ColorDialog
         Dim thisButton As Button
         thisButton = sender

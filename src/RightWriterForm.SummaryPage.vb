@@ -13,8 +13,8 @@ Partial Public Class RightWriterForm
     ''' </summary>
     Private Sub ResultsBrowser_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles ResultsBrowser.DocumentCompleted
         Dim Output As String = String.Empty
-        Dim VeryHardGradeText As String
-        Dim HardGradeText As String
+        Dim FleschKincaidGradeText As String
+        Dim FogGradeText As String
         Dim GradeLevelText As String
         Dim FkGradeValue As Double
         Dim FogGradeValue As Double
@@ -61,8 +61,8 @@ Partial Public Class RightWriterForm
             Dim strReadabilityIndex As String = Me.ExtractValue(resultStr, "READABILITY INDEX:.*")
             Dim strFogIndex As String = Me.ExtractValue(resultStr, "The Fog Index for this document is :.*")
             'Calculate Some Grade Levels
-            HardGradeText = MakeGradeText(CInt(Math.Round(CDbl(strFogIndex))))
-            VeryHardGradeText = MakeGradeText(CInt(Math.Round(CDbl(strReadabilityIndex))))
+            FogGradeText = MakeGradeText(CInt(Math.Round(CDbl(strFogIndex))))
+            FleschKincaidGradeText = MakeGradeText(CInt(Math.Round(CDbl(strReadabilityIndex))))
             ' CInt rounds to even, so the sum is rounded, halved as a Double, then rounded again.
             ' For Fog 10.2 and FK 8.5: 18.7 + 0.09 = 18.79, rounded to 19, halved to 9.5, rounded
             ' to 10. The added 0.09 pushes sums from x.41 up past the midpoint, so 20.45 becomes
@@ -78,7 +78,7 @@ Partial Public Class RightWriterForm
             Output += Environment.NewLine & "<blockquote>"
             Output += Environment.NewLine & "<p>The Readability Index is a measure of how easy or difficult it is to read the document based on the level of education needed by a reader to understand it. A good value for the Flesch-Kincaid Index is between 7 and 9. The possible Flesch-Kincaid values are between 1 and 50 with 1 being a first grade reading level and 50 being unreadable. The indexes are generally based on the number of words per sentence and the number of syllables per word. The Flesch Index rates on a scale of 1-100 and is basically the same as the Flesch-Kincaid index except expressed on a 100 point scale. </p>"
             Output += Environment.NewLine & "<p>A high rating, such as 13 does not indicate the material is appropriate for college level readers. It means the document is unnecessarily complex and hard to read. Most business and general writing falls between the 6th and 10th grade levels. </p>"
-            Output += Environment.NewLine & "<p>These numbers indicate the estimated reading grade level required to understand the material. According to the Flesch-Kincaid Index, which is the US Government Department Of Defense Standard for producing manuals, the reader of this document requires a " & VeryHardGradeText & " grade reading level to understand it. According to the Fog Index, the user requires a " & HardGradeText & " grade reading level. The average of these indicates your reader needs a " & GradeLevelText & " grade reading level. A reading score between 7th grade and 11th grade is considered good. Lower scores indicate simplistic text and higher scores will be difficult for most of the population to understand. </p>"
+            Output += Environment.NewLine & "<p>These numbers indicate the estimated reading grade level required to understand the material. According to the Flesch-Kincaid Index, which is the US Government Department Of Defense Standard for producing manuals, the reader of this document requires a " & FleschKincaidGradeText & " grade reading level to understand it. According to the Fog Index, the user requires a " & FogGradeText & " grade reading level. The average of these indicates your reader needs a " & GradeLevelText & " grade reading level. A reading score between 7th grade and 11th grade is considered good. Lower scores indicate simplistic text and higher scores will be difficult for most of the population to understand. </p>"
             Output += Environment.NewLine & "</blockquote>"
 
 
@@ -148,7 +148,7 @@ Partial Public Class RightWriterForm
             '*****************************************************************************************************************
             Dim startMatch As Match = Me.DoSearch(resultStr, "The Fog Index for this document is :.*")(0)
             Dim endMatch As Match = Me.DoSearch(resultStr, "STRENGTH INDEX:.*")(0)
-            Dim statText As String = Me.GetParaGraph(resultStr, startMatch, endMatch)
+            Dim statText As String = Me.GetParagraph(resultStr, startMatch, endMatch)
             ' In .NET "." stops at LF but matches CR, so each matched line can end with a CR. The
             ' Trim in the loop removes it.
             Dim stats As MatchCollection = Me.DoSearch(statText, ".*:.*")
@@ -186,32 +186,32 @@ Partial Public Class RightWriterForm
             End Try
             ' The text before the first colon becomes the bold heading, and the text after it
             ' holds the dash-separated recommendations.
-            Dim strengthText As String = Me.GetParaGraph(resultStr, startMatch, endMatch)
+            Dim strengthText As String = Me.GetParagraph(resultStr, startMatch, endMatch)
             Try
-                Dim strngthHTML As String = "<p><strong>" & strengthText.Split(":")(0) & ":</strong></p>"
-                Output += Environment.NewLine & strngthHTML
+                Dim strengthHtml As String = "<p><strong>" & strengthText.Split(":")(0) & ":</strong></p>"
+                Output += Environment.NewLine & strengthHtml
             Catch ex As Exception
                 Output += Environment.NewLine & ex.Message & " : " & ex.StackTrace & " : strngthText(" & strengthText & ")"
             End Try
-            Dim rcmdHTML As String = "<ul>"
+            Dim recommendationsHtml As String = "<ul>"
             Try
                 ' Only the text between the first and second colon is used. Without a colon, index
                 ' 1 throws, the exception is swallowed, and an empty list is written. Each item is
                 ' trimmed only for the emptiness check and is written untrimmed.
                 Dim localResult As String = strengthText.Split(":")(1)
-                Dim strngthRcmds() As String = localResult.Split("-")
-                If strngthRcmds.Length > 0 Then
-                    For Each item As String In strngthRcmds
+                Dim strengthRecommendations() As String = localResult.Split("-")
+                If strengthRecommendations.Length > 0 Then
+                    For Each item As String In strengthRecommendations
                         If item.Trim <> String.Empty Then
-                            rcmdHTML += "<li>" & item & "</li>"
+                            recommendationsHtml += "<li>" & item & "</li>"
                         End If
 
                     Next
                 End If
             Catch ex As Exception
             End Try
-            rcmdHTML += Environment.NewLine & "</ul>"
-            Output += Environment.NewLine & rcmdHTML
+            recommendationsHtml += Environment.NewLine & "</ul>"
+            Output += Environment.NewLine & recommendationsHtml
             Output += Environment.NewLine & "<p>The Strength Index is a measure of the strength of the writing style. Manuals and business letters should have a strength of 80% or higher. Reports or technical documents should have a strength of 50% or higher.You can increase the strength of writing by using fewer complex sentences and using the active voice. </p>"
             Output += Environment.NewLine & "</blockquote>"
             Output += Environment.NewLine & "<table width=""32%"" align=""center"" style=""font-family:sans-serif; font-size:10pt; border-collapse:collapse"">"
@@ -242,12 +242,12 @@ Partial Public Class RightWriterForm
             Output += Environment.NewLine & "<td width=""1"" style=""width:1px; border-left:1px solid black""></td>"
             Output += Environment.NewLine & "<td width=""197"" style=""vertical-align:bottom; height:70pt"">"
             ' A zero or negative strength is drawn as a 2% sliver so the bar stays visible.
-            Dim mstrengthIndex As Double = CDbl(strengthIndex) * 100
-            If mstrengthIndex <= 0 Then mstrengthIndex = 2
-            Output += "<div style=""height:" & 100 - mstrengthIndex & "%; font-size:10pt; width:100%"">"
+            Dim strengthPercent As Double = CDbl(strengthIndex) * 100
+            If strengthPercent <= 0 Then strengthPercent = 2
+            Output += "<div style=""height:" & 100 - strengthPercent & "%; font-size:10pt; width:100%"">"
             Output += "</div>"
             Output += Environment.NewLine & "<!-- Here the height is a percentage of the scale if the index is 5 and the scale is 15 that is 33% so set to 33% -->"
-            Output += Environment.NewLine & "<div style=""height:" & mstrengthIndex.ToString & "%; background-color: " & Me.GetColor("ST") & "; font-size:0pt; width:80%; align=center""></div></td>"
+            Output += Environment.NewLine & "<div style=""height:" & strengthPercent.ToString & "%; background-color: " & Me.GetColor("ST") & "; font-size:0pt; width:80%; align=center""></div></td>"
             Output += Environment.NewLine & "</tr>"
             Output += Environment.NewLine & "<tr>"
             Output += Environment.NewLine & "<td style=""vertical-align:top; text-align:right; line-height:10pt; width:24pt"">&nbsp;</td>"
@@ -271,7 +271,7 @@ Partial Public Class RightWriterForm
             ' match the output exactly.
             startMatch = Me.DoSearch(resultStr, "TERSE  \| ------------ NORMAL ------------ \|     WORDY")(0)
             endMatch = Me.DoSearch(resultStr, "JARGON INDEX:.*")(0)
-            Dim descriptiveIndexText As String = Me.GetParaGraph(resultStr, startMatch, endMatch)
+            Dim descriptiveIndexText As String = Me.GetParagraph(resultStr, startMatch, endMatch)
             Output += Environment.NewLine & "<p><strong>" & descriptiveIndexText & "</strong></p>"
             Output += Environment.NewLine & "<p>The Descriptive Index is a measure of the use of adjectives and adverbs. Adjectives and adverbs are modifiers which alter the meaning of nouns and verbs. Too few indicate simplistic writing. Too many indicate an excessively wordy document. A normal value is from 0.2 to 0.9. Less than 0.2 indicates a choppy document that is very terse. Over 0.9 indicates the writing is overly descriptive. </p>"
             Output += Environment.NewLine & "</blockquote>"
@@ -306,11 +306,11 @@ Partial Public Class RightWriterForm
             Output += Environment.NewLine & "<td width=""197"" style=""vertical-align:bottom; height:180pt""><!-- Here the height is a percentage of the scale if the index is 5 and the scale is 15 that is 33% so set to 33% -->"
             ' The descriptive value is scaled by 77 to a percentage of the cell height. For
             ' example, 0.9 gives 69.3% and 1.1 gives 84.7%.
-            Dim mdescriptiveIndexPercent As Double = CDbl(DescriptiveIndex) * 77
-            If mdescriptiveIndexPercent <= 0 Then mdescriptiveIndexPercent = 2
-            Output += "<div style=""height:" & 100 - mdescriptiveIndexPercent & "%; font-size:10pt; width:100%"">"
+            Dim descriptiveIndexPercent As Double = CDbl(DescriptiveIndex) * 77
+            If descriptiveIndexPercent <= 0 Then descriptiveIndexPercent = 2
+            Output += "<div style=""height:" & 100 - descriptiveIndexPercent & "%; font-size:10pt; width:100%"">"
             Output += "</div>"
-            Output += Environment.NewLine & "<div style=""height:" & mdescriptiveIndexPercent.ToString & "%; background-color: " & GetColor("DS") & "; font-size:0pt; width:80%; align=center""></div></td>"
+            Output += Environment.NewLine & "<div style=""height:" & descriptiveIndexPercent.ToString & "%; background-color: " & GetColor("DS") & "; font-size:0pt; width:80%; align=center""></div></td>"
             Output += Environment.NewLine & "</tr>"
             Output += Environment.NewLine & "<tr>"
             Output += Environment.NewLine & "<td style=""vertical-align:top; text-align:right; line-height:10pt; width:24pt"">&nbsp;</td>"
@@ -359,11 +359,11 @@ Partial Public Class RightWriterForm
             Output += Environment.NewLine & "<td width=""197"" style=""vertical-align:bottom; height:180pt""><!-- Here the height is a percentage of the scale if the index is 5 and the scale is 15 that is 33% so set to 33% -->"
             ' Jargon is scaled against a top of 1.1 in Decimal arithmetic, then CInt rounds to
             ' even. For example, 0.5 gives 45.45, which becomes 45%.
-            Dim mJargon As Integer = CInt(CDec(Jargon) / 1.1D * 100)
-            If mJargon <= 0 Then mJargon = 2
-            Output += "<div style=""height:" & 100 - mJargon & "%; font-size:10pt; width:100%"">"
+            Dim jargonPercent As Integer = CInt(CDec(Jargon) / 1.1D * 100)
+            If jargonPercent <= 0 Then jargonPercent = 2
+            Output += "<div style=""height:" & 100 - jargonPercent & "%; font-size:10pt; width:100%"">"
             Output += "</div>"
-            Output += Environment.NewLine & "<div style=""height: " & mJargon.ToString & "%; background-color: " & Me.GetColor("JAR") & "; font-size:0pt; width:80%; align=center""></div></td>"
+            Output += Environment.NewLine & "<div style=""height: " & jargonPercent.ToString & "%; background-color: " & Me.GetColor("JAR") & "; font-size:0pt; width:80%; align=center""></div></td>"
             Output += Environment.NewLine & "</tr>"
             Output += Environment.NewLine & "<tr>"
             Output += Environment.NewLine & "<td style=""vertical-align:top; text-align:right; line-height:10pt; width:24pt"">&nbsp;</td>"
@@ -385,7 +385,7 @@ Partial Public Class RightWriterForm
             Output += Environment.NewLine & "<p>&nbsp;</p>"
             startMatch = Me.DoSearch(resultStr, "SENTENCE STRUCTURE RECOMMENDATIONS:")(0)
             endMatch = Me.DoSearch(resultStr, "<< WORDS TO REVIEW >>")(0)
-            Dim sentenceStr As String = Me.GetParaGraph(resultStr, startMatch, endMatch)
+            Dim sentenceStr As String = Me.GetParagraph(resultStr, startMatch, endMatch)
             ' Splitting on CR alone leaves a leading LF on every later piece, so a piece counts as
             ' empty only between two adjacent CRs.
             Dim suggestions() As String = sentenceStr.Split(Microsoft.VisualBasic.ControlChars.Cr)
@@ -411,7 +411,7 @@ Partial Public Class RightWriterForm
             Output += Environment.NewLine & "<p>&nbsp;</p>"
             startMatch = Me.DoSearch(resultStr, "its effect on the reader.")(0)
             endMatch = Me.DoSearch(resultStr, "<< END OF WORDS TO REVIEW LIST >>")(0)
-            Dim wordsText As String = Me.GetParaGraph(resultStr, startMatch, endMatch)
+            Dim wordsText As String = Me.GetParagraph(resultStr, startMatch, endMatch)
             ' Each match runs from the first digit on a line to the end of that line. With no
             ' quantified group, a Match has exactly one Capture, equal to its own value.
             stats = Me.DoSearch(wordsText, "[0-9].*")

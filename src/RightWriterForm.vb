@@ -192,21 +192,21 @@ Partial Public Class RightWriterForm
                             ElseIf Not (codedText.Contains("IS SENTENCE TOO DIFFICULT?") Or codedText.Contains("DO SUBJECT AND VERB AGREE IN NUMBER?") Or codedText.Contains("REPLACE BY") Or codedText.Contains("LONG SENTENCE") Or codedText.Contains("SPLIT INTO") Or codedText.Contains("IS THIS AMBIGUOUS?") Or codedText.Contains("IS THIS A COMPLETE SENTENCE?") Or codedText.Contains("IS SENTENCE TOO NEGATIVE?") Or codedText.Contains("CAN SIMPLER TERMS BE USED?") Or codedText.Contains("REPEATED WORD *")) Then
                                 ' Each pair is tried in order and the first non-empty result wins,
                                 ' so reordering these searches changes which phrase gets marked.
-                                searchResult = DoSearch1(codeMatch.Value, "REPLACE-BY")
+                                searchResult = SearchBetween(codeMatch.Value, "REPLACE-BY")
                                 If searchResult = String.Empty Then
-                                    searchResult = DoSearch1(codeMatch.Value, "SHOULD-BE")
+                                    searchResult = SearchBetween(codeMatch.Value, "SHOULD-BE")
                                     If searchResult = String.Empty Then
-                                        searchResult = DoSearch1(codeMatch.Value, "AFTER-\?")
+                                        searchResult = SearchBetween(codeMatch.Value, "AFTER-\?")
                                         If searchResult = String.Empty Then
-                                            searchResult = DoSearch1(codeMatch.Value, "BY-\*{1}>{1}")
+                                            searchResult = SearchBetween(codeMatch.Value, "BY-\*{1}>{1}")
                                             If searchResult = String.Empty Then
-                                                searchResult = DoSearch1(codeMatch.Value, "\?{1}-\*{1}>{1}")
+                                                searchResult = SearchBetween(codeMatch.Value, "\?{1}-\*{1}>{1}")
                                                 If searchResult = String.Empty Then
-                                                    searchResult = DoSearch1(codeMatch.Value, "IS-BEING")
+                                                    searchResult = SearchBetween(codeMatch.Value, "IS-BEING")
                                                     If searchResult = String.Empty Then
-                                                        searchResult = DoSearch1(codeMatch.Value, "IS-CORRECT")
+                                                        searchResult = SearchBetween(codeMatch.Value, "IS-CORRECT")
                                                         If searchResult = String.Empty Then
-                                                            searchResult = DoSearch1(codeMatch.Value, "WITH-\*{1}>{1}")
+                                                            searchResult = SearchBetween(codeMatch.Value, "WITH-\*{1}>{1}")
                                                             ' Only the WITH pair strips surrounding double
                                                             ' quotes from the result.
                                                             If searchResult <> String.Empty And searchResult.Contains("""") Then
@@ -322,10 +322,10 @@ Partial Public Class RightWriterForm
                             End If
 
                             lastPara = curPara
-                            ' GetParaGraph yields the text following this code. An empty result
+                            ' GetParagraph yields the text following this code. An empty result
                             ' means the next code belongs to the current paragraph, so no
                             ' paragraph break is added.
-                            curPara = GetParaGraph(outputText, codeMatch)
+                            curPara = GetParagraph(outputText, codeMatch)
                             If curPara <> String.Empty Then AppendText(vbCrLf, "P", String.Empty, String.Empty)
                             StatusProgressBar.Value = codeMatch.Index
                             lastMatch = codeMatch
@@ -472,7 +472,7 @@ Partial Public Class RightWriterForm
         Try
             matches = Regex.Matches(stringtotest, pattern, RegexOptions.None)
         Catch ex As Exception
-            Console.WriteLine("Nothing returned from DeoSearch()")
+            Console.WriteLine("Nothing returned from DoSearch()")
             matches = Nothing
         End Try
         Return matches
@@ -483,7 +483,7 @@ Partial Public Class RightWriterForm
     ''' trimmed text between the end of the first A match and the start of the first B match. For
     ''' example, "REPLACE-BY" on "X REPLACE foo BY bar" gives "foo".
     ''' </summary>
-    Public Function DoSearch1(ByVal stringtotest As String, ByVal pattern As String) As String
+    Public Function SearchBetween(ByVal stringtotest As String, ByVal pattern As String) As String
         Dim length As Integer
         Dim start As Integer = -1
         length = -1
@@ -545,7 +545,7 @@ Partial Public Class RightWriterForm
         Application.ExitThread()
     End Sub
 
-    Private Sub ExicuteShell_Exited(ByVal sender As Object, ByVal e As EventArgs) Handles ExecuteShell.Exited
+    Private Sub ExecuteShell_Exited(ByVal sender As Object, ByVal e As EventArgs) Handles ExecuteShell.Exited
         If openFile Then
             GenerateHtml()
         Else
@@ -609,7 +609,7 @@ Partial Public Class RightWriterForm
         outputInfo = Nothing
     End Sub
 
-    Private Sub SetOptions_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripMenuItem2.Click
+    Private Sub SetOptions_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OptionsToolStripMenuItem.Click
         Dim pages As New PropertyPages()
         If pages.ShowDialog() = DialogResult.OK Then
             ' Settings are saved and reapplied only when the dialog is confirmed with OK.
@@ -765,16 +765,16 @@ Partial Public Class RightWriterForm
     ''' <summary>
     ''' The text after a marker up to the next marker, or to the end.
     ''' </summary>
-    Private Function GetParaGraph(ByVal text As String, ByVal codeMatch As Match) As String
+    Private Function GetParagraph(ByVal text As String, ByVal codeMatch As Match) As String
         Dim nextMatch As Match = codeMatch.NextMatch()
-        If nextMatch.Success Then Return GetParaGraph(text, codeMatch, nextMatch)
+        If nextMatch.Success Then Return GetParagraph(text, codeMatch, nextMatch)
         Return text.Substring(codeMatch.Index + codeMatch.Length)
     End Function
 
     ''' <summary>
     ''' The text between the end of the first match and the start of the second.
     ''' </summary>
-    Private Function GetParaGraph(ByVal text As String, ByVal startMatch As Match, ByVal endMatch As Match) As String
+    Private Function GetParagraph(ByVal text As String, ByVal startMatch As Match, ByVal endMatch As Match) As String
         Return text.Substring(startMatch.Index + startMatch.Length, endMatch.Index - startMatch.Index - startMatch.Length)
     End Function
 

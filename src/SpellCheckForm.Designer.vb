@@ -36,8 +36,8 @@ Partial Class SpellCheckForm
         Me.addToDictButton = New System.Windows.Forms.Button()
         Me.suggestionsLabel = New System.Windows.Forms.Label()
         Me.lblReplace = New System.Windows.Forms.Label()
-        Me.lblMispelled = New System.Windows.Forms.Label()
-        Me.lblPortuguese = New System.Windows.Forms.Label()
+        Me.lblMisspelled = New System.Windows.Forms.Label()
+        Me.lblSpanish = New System.Windows.Forms.Label()
         Me.cboLanguage = New System.Windows.Forms.ComboBox()
         Me.lblFrench = New System.Windows.Forms.Label()
         Me.cboLanguage2 = New System.Windows.Forms.ComboBox()
@@ -167,24 +167,24 @@ Partial Class SpellCheckForm
         Me.lblReplace.TabIndex = 17
         Me.lblReplace.Text = "Replace"
         '
-        'lblMispelled
+        'lblMisspelled
         '
-        Me.lblMispelled.AutoSize = True
-        Me.lblMispelled.BackColor = System.Drawing.Color.Transparent
-        Me.lblMispelled.Location = New System.Drawing.Point(64, 40)
-        Me.lblMispelled.Name = "lblMispelled"
-        Me.lblMispelled.Size = New System.Drawing.Size(0, 13)
-        Me.lblMispelled.TabIndex = 18
+        Me.lblMisspelled.AutoSize = True
+        Me.lblMisspelled.BackColor = System.Drawing.Color.Transparent
+        Me.lblMisspelled.Location = New System.Drawing.Point(64, 40)
+        Me.lblMisspelled.Name = "lblMisspelled"
+        Me.lblMisspelled.Size = New System.Drawing.Size(0, 13)
+        Me.lblMisspelled.TabIndex = 18
         '
-        'lblPortuguese
+        'lblSpanish
         '
-        Me.lblPortuguese.AutoSize = True
-        Me.lblPortuguese.BackColor = System.Drawing.Color.Transparent
-        Me.lblPortuguese.Location = New System.Drawing.Point(232, 104)
-        Me.lblPortuguese.Name = "lblPortuguese"
-        Me.lblPortuguese.Size = New System.Drawing.Size(46, 13)
-        Me.lblPortuguese.TabIndex = 36
-        Me.lblPortuguese.Text = "Spanish"
+        Me.lblSpanish.AutoSize = True
+        Me.lblSpanish.BackColor = System.Drawing.Color.Transparent
+        Me.lblSpanish.Location = New System.Drawing.Point(232, 104)
+        Me.lblSpanish.Name = "lblSpanish"
+        Me.lblSpanish.Size = New System.Drawing.Size(46, 13)
+        Me.lblSpanish.TabIndex = 36
+        Me.lblSpanish.Text = "Spanish"
         '
         'cboLanguage
         '
@@ -216,11 +216,11 @@ Partial Class SpellCheckForm
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(336, 270)
-        Me.Controls.Add(Me.lblPortuguese)
+        Me.Controls.Add(Me.lblSpanish)
         Me.Controls.Add(Me.cboLanguage)
         Me.Controls.Add(Me.lblFrench)
         Me.Controls.Add(Me.cboLanguage2)
-        Me.Controls.Add(Me.lblMispelled)
+        Me.Controls.Add(Me.lblMisspelled)
         Me.Controls.Add(Me.lblReplace)
         Me.Controls.Add(Me.suggestionsLabel)
         Me.Controls.Add(Me.addToDictButton)
@@ -259,8 +259,8 @@ Partial Class SpellCheckForm
     Friend WithEvents addToDictButton As System.Windows.Forms.Button
     Friend WithEvents suggestionsLabel As System.Windows.Forms.Label
     Friend WithEvents lblReplace As System.Windows.Forms.Label
-    Friend WithEvents lblMispelled As System.Windows.Forms.Label
-    Friend WithEvents lblPortuguese As System.Windows.Forms.Label
+    Friend WithEvents lblMisspelled As System.Windows.Forms.Label
+    Friend WithEvents lblSpanish As System.Windows.Forms.Label
     Friend WithEvents cboLanguage As System.Windows.Forms.ComboBox
     Friend WithEvents lblFrench As System.Windows.Forms.Label
     Friend WithEvents cboLanguage2 As System.Windows.Forms.ComboBox

@@ -17,7 +17,7 @@ Public Class SpellCheckForm
     ''' </summary>
     Private Sub ShowNextWord()
         atEnd = Not spellControl.SpellCheck()
-        lblMispelled.Text = spellControl.CurrentWord
+        lblMisspelled.Text = spellControl.CurrentWord
         suggestionsLabel.Text = "Suggestions"
         checkWordTextBox.Text = spellControl.CurrentWord
         ShowSuggestions(spellControl.CurrentWord)

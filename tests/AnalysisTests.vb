@@ -79,13 +79,13 @@ Public Class AnalysisTests
     End Sub
 
     <Fact>
-    Public Sub DoSearch1TakesTheTextBetweenThePair()
+    Public Sub SearchBetweenTakesTheTextBetweenThePair()
         Dim form As RightWriterForm = StartProgram()
         Try
-            Assert.Equal("utilize", form.DoSearch1("<<* 12. REPLACE utilize BY use *>>", "REPLACE-BY"))
-            Assert.Equal("use", form.DoSearch1("<<* 12. REPLACE utilize BY use *>>", "BY-\*{1}>{1}"))
-            Assert.Equal(String.Empty, form.DoSearch1("<<* 12. REPLACE utilize BY use *>>", "SHOULD-BE"))
-            Assert.Equal(String.Empty, form.DoSearch1("X BY y REPLACE z", "REPLACE-BY"))
+            Assert.Equal("utilize", form.SearchBetween("<<* 12. REPLACE utilize BY use *>>", "REPLACE-BY"))
+            Assert.Equal("use", form.SearchBetween("<<* 12. REPLACE utilize BY use *>>", "BY-\*{1}>{1}"))
+            Assert.Equal(String.Empty, form.SearchBetween("<<* 12. REPLACE utilize BY use *>>", "SHOULD-BE"))
+            Assert.Equal(String.Empty, form.SearchBetween("X BY y REPLACE z", "REPLACE-BY"))
         Finally
             form.Dispose()
         End Try

@@ -64,7 +64,7 @@ Public Class OptionsTests
     ''' and sets the Usage button's colour as its colour dialog does; then closes it.
     ''' </summary>
     Private Shared Sub ChooseOptions(ByVal form As RightWriterForm, ByVal close As Action(Of PropertyPages), Optional ByVal usage As Color = Nothing)
-        AnswerDialogs(Sub() form.ToolStripMenuItem2.PerformClick(),
+        AnswerDialogs(Sub() form.OptionsToolStripMenuItem.PerformClick(),
                       Sub(dialog)
                           Dim pages As PropertyPages = CType(dialog, PropertyPages)
                           If Not usage.IsEmpty Then

@@ -31,7 +31,7 @@ Public Class SpellCheckTests
         Dim seen As New List(Of String)
         Dim offered As New List(Of Object())
         Dim record As Action(Of SpellCheckForm) = Sub(ByVal form As SpellCheckForm)
-                                                             seen.Add(form.lblMispelled.Text)
+                                                             seen.Add(form.lblMisspelled.Text)
                                                              offered.Add(form.suggestionsComboBox.Items.Cast(Of Object)().ToArray())
                                                          End Sub
         Dim result As String = SpellCheck("Thiss letter will recieve a reply.",
@@ -50,9 +50,9 @@ Public Class SpellCheckTests
     Public Sub IgnoreAllPassesEveryOccurrence()
         Dim seen As New List(Of String)
         Dim result As String = SpellCheck("A blorf met a blorf and a smal dog.",
-            Sub(form) seen.Add(form.lblMispelled.Text),
+            Sub(form) seen.Add(form.lblMisspelled.Text),
             Sub(form) form.ignoreAllBtn.PerformClick(),
-            Sub(form) seen.Add(form.lblMispelled.Text),
+            Sub(form) seen.Add(form.lblMisspelled.Text),
             Sub(form) form.closeBtn.PerformClick())
         Assert.Equal({"blorf", "smal"}, seen)
         Assert.Equal("A blorf met a blorf and a smal dog.", result)
@@ -66,11 +66,11 @@ Public Class SpellCheckTests
             Dim seen As New List(Of String)
             ' At the end of the text after + Dict., the form closes itself as Done.
             SpellCheck("Our zorbleck is ready.",
-                Sub(form) seen.Add(form.lblMispelled.Text),
+                Sub(form) seen.Add(form.lblMisspelled.Text),
                 Sub(form) form.addToDictButton.PerformClick())
             Assert.Equal({"zorbleck"}, seen)
             ' The program started again loads the user's file with the dictionary.
-            SpellCheck("Our zorbleck is ready.", Sub(form) seen.Add(form.lblMispelled.Text))
+            SpellCheck("Our zorbleck is ready.", Sub(form) seen.Add(form.lblMisspelled.Text))
             Assert.Equal({"zorbleck", ""}, seen)
         Finally
             If before Is Nothing Then IO.File.Delete(userFile) Else IO.File.WriteAllText(userFile, before)
