@@ -111,8 +111,8 @@ Partial Public Class RightWriterForm
             ' Bar height is the index as a percentage of a fixed top: 17 for FK and 16 for Fog. FK
             ' 8.5 gives 50% and Fog 12 gives 75%. Nothing caps the top, so FK 20 gives 117.6% and
             ' a spacer height of -17.6%.
-            FkGradeValue = CDbl(strReadabilityIndex / 17 * 100)
-            FogGradeValue = CDbl(strFogIndex / 16 * 100)
+            FkGradeValue = strReadabilityIndex / 17 * 100
+            FogGradeValue = strFogIndex / 16 * 100
             ' A zero or negative index is drawn as a 2% sliver with a 98% spacer above it, so the
             ' bar never disappears.
             If FkGradeValue <= 0 Then FkGradeValue = 2
@@ -157,7 +157,7 @@ Partial Public Class RightWriterForm
             Output += Environment.NewLine & "<ul>"
             If stats.Count > 0 Then
                 For Each item As Match In stats
-                    Output += "<li>" & item.Value.Trim(" ", Microsoft.VisualBasic.ControlChars.Cr, Microsoft.VisualBasic.ControlChars.Cr, Microsoft.VisualBasic.ControlChars.Lf) & "</li>"
+                    Output += "<li>" & item.Value.Trim(" ", Microsoft.VisualBasic.ControlChars.Cr, Microsoft.VisualBasic.ControlChars.Lf) & "</li>"
                 Next
             End If
             Output += Environment.NewLine & "</ul>"
@@ -170,7 +170,7 @@ Partial Public Class RightWriterForm
             Dim strengthIndex As String = Me.ExtractValue(resultStr, "STRENGTH INDEX:.*")
             ' The analyser reports strength as a fraction, so 0.73 is shown as 73%. The same value
             ' times 100 sets the bar height below.
-            Output += Environment.NewLine & "<h2>STRENGTH INDEX: " & (CDbl(strengthIndex) / 1 * 100).ToString & "% </h2>"
+            Output += Environment.NewLine & "<h2>STRENGTH INDEX: " & (CDbl(strengthIndex) * 100).ToString & "% </h2>"
             Output += Environment.NewLine & "<blockquote>"
 
             ' If a marker is missing, the error text goes into the report and the summary ends
@@ -188,8 +188,7 @@ Partial Public Class RightWriterForm
             ' holds the dash-separated recommendations.
             Dim strengthText As String = Me.GetParagraph(resultStr, startMatch, endMatch)
             Try
-                Dim strengthHtml As String = "<p><strong>" & strengthText.Split(":")(0) & ":</strong></p>"
-                Output += Environment.NewLine & strengthHtml
+                Output += Environment.NewLine & "<p><strong>" & strengthText.Split(":")(0) & ":</strong></p>"
             Catch ex As Exception
                 Output += Environment.NewLine & ex.Message & " : " & ex.StackTrace & " : strngthText(" & strengthText & ")"
             End Try
@@ -198,8 +197,7 @@ Partial Public Class RightWriterForm
                 ' Only the text between the first and second colon is used. Without a colon, index
                 ' 1 throws, the exception is swallowed, and an empty list is written. Each item is
                 ' trimmed only for the emptiness check and is written untrimmed.
-                Dim localResult As String = strengthText.Split(":")(1)
-                Dim strengthRecommendations() As String = localResult.Split("-")
+                Dim strengthRecommendations() As String = strengthText.Split(":")(1).Split("-")
                 If strengthRecommendations.Length > 0 Then
                     For Each item As String In strengthRecommendations
                         If item.Trim <> String.Empty Then
@@ -264,7 +262,7 @@ Partial Public Class RightWriterForm
             ' ****************************************************************************************************************
             'Descriptive Index
             '*****************************************************************************************************************
-            DescriptiveIndex = endMatch.Value.Split(":")(1).Trim(vbCr, vbLf, vbCr, " ")
+            DescriptiveIndex = endMatch.Value.Split(":")(1).Trim(vbCr, vbLf, " ")
             Output += Environment.NewLine & "<h2>DESCRIPTIVE INDEX: " & DescriptiveIndex & "</h2>"
             Output += Environment.NewLine & "<blockquote>"
             ' The pipes are escaped because "|" is alternation in a regex, and the spacing must
@@ -424,8 +422,8 @@ Partial Public Class RightWriterForm
                 Output += Environment.NewLine & "colloquial, or jargon.  As you review each word, consider how it affects the reader.</p>"
                 For Each item As Match In stats
                     For Each capture As System.Text.RegularExpressions.Capture In item.Captures
-                        If capture.Value.Trim(vbCr, vbCr, vbLf, " ") <> String.Empty Then
-                            Output += Environment.NewLine & capture.Value.Trim(vbCr, vbCr, vbLf, " ") & "<br />"
+                        If capture.Value.Trim(vbCr, vbLf, " ") <> String.Empty Then
+                            Output += Environment.NewLine & capture.Value.Trim(vbCr, vbLf, " ") & "<br />"
                         End If
                     Next
                 Next

@@ -280,8 +280,6 @@ Partial Public Class RightWriterForm
                                 If position < 0 Then
                                     Dim hiddenDiv As HtmlElement = RightWriteBrowser.Document.CreateElement("DIV")
                                     hiddenDiv.Style = "display:none"
-                                    hiddenDiv = RightWriteBrowser.Document.CreateElement("DIV")
-                                    hiddenDiv.Style = "display:none"
                                     ' The hidden span's id comes from the match index and is
                                     ' passed to MakeSpan, which ties the tooltip to that span.
                                     Dim hiddenSpan As HtmlElement = MakeHiddenSpan(codeMatch.Value, codeMatch.Index)
@@ -585,14 +583,12 @@ Partial Public Class RightWriterForm
             result = String.Empty
         Else
             Try
-                Dim fileText As String
                 ' The file is read through a RichTextBox in plain-text mode and disposed straight
                 ' after.
                 Using reader As New RichTextBox()
                     reader.LoadFile(DataPath & "\test.out", RichTextBoxStreamType.PlainText)
-                    fileText = reader.Text
+                    result = reader.Text
                 End Using
-                result = fileText
             Catch ex As IOException
                 ' On a missing file the error message is returned as the text and then parsed as
                 ' analyzer output. The demo build returns empty text, which yields no codes.
@@ -606,7 +602,6 @@ Partial Public Class RightWriterForm
         Dim outputInfo As New FileInfo(DataPath & "\test.out")
         ' Shows the growing size of test.out while the analyzer writes it.
         UpdateStatus("Analyzing test.txt(" & CStr(outputInfo.Length) & ")...(please wait)")
-        outputInfo = Nothing
     End Sub
 
     Private Sub SetOptions_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OptionsToolStripMenuItem.Click
